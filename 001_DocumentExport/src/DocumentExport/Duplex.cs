@@ -1,0 +1,30 @@
+using System;
+using System.Drawing.Printing;
+
+namespace DocumentExport
+{
+    /// <summary>
+    /// Tri-state duplex flag, with -1 meaning not determined.
+    /// </summary>
+    enum DuplexState
+    {
+        Unknown = -1,
+        Enabled =  1,
+        Disabled = 0
+    }
+
+    enum CopyMode
+    {
+        Single = 1,
+        Multiple = 2
+    }
+
+    enum ExportMode
+    {
+        Default = 0,
+        Fast = 1,
+        Balanced = 2,
+        High = 3,
+        Custom = 4
+    }
+}

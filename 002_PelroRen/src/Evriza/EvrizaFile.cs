@@ -1,0 +1,10 @@
+using System;
+
+namespace Evriza
+{
+    class EvrizaFile
+    {
+        public string Filename { get; set; }
+        public DateTime LastTime { get; set; }
+    }
+}

@@ -1,0 +1,11 @@
+namespace Sync.Common
+{
+    /// <summary>
+    /// Selects which of a file's timestamps is meant.
+    /// </summary>
+    public enum FileTimeType {
+        FTTWrite,
+        FTTAccess,
+        FTTCreation
+    }
+}

@@ -1,0 +1,50 @@
+Partial Class frmLabelEditor
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents pnlWorkPanel As Panel
+    Friend WithEvents btnLine As Button
+    Friend WithEvents lblLabelName As Label
+    Friend WithEvents cmsLabel As ContextMenuStrip
+    Friend WithEvents tsmiCut As ToolStripMenuItem
+    Friend WithEvents tsmiCopy As ToolStripMenuItem
+    Friend WithEvents tsmiPaste As ToolStripMenuItem
+    Friend WithEvents tsmiDelete As ToolStripMenuItem
+    Friend WithEvents tsmiQuickLinkSelector As ToolStripMenuItem
+    Friend WithEvents NotLinkedToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents tsSeparator As ToolStripSeparator
+    Friend WithEvents tsmiRotateLeft As ToolStripMenuItem
+    Friend WithEvents tsmiRotateRight As ToolStripMenuItem
+    Friend WithEvents tsmiPositionOnLabel As ToolStripMenuItem
+    Friend WithEvents tsmiTop As ToolStripMenuItem
+    Friend WithEvents tsmiLeft As ToolStripMenuItem
+    Friend WithEvents tsmiRight As ToolStripMenuItem
+    Friend WithEvents tsmiBottom As ToolStripMenuItem
+    Friend WithEvents dlgFontChooser As FontDialog
+    Friend WithEvents pnlLabel As PictureBox
+    Friend WithEvents dlgColor As ColorDialog
+    Friend WithEvents dtsData As DataSet
+    Friend WithEvents ssStatus As StatusStrip
+    Friend WithEvents tslblStatus As ToolStripStatusLabel
+    Friend WithEvents pnlToolbar As Panel
+    Friend WithEvents grpPositioning As GroupBox
+    Friend WithEvents btnDown As Button
+    Friend WithEvents btnRight As Button
+    Friend WithEvents btnLeft As Button
+    Friend WithEvents btnUp As Button
+    Friend WithEvents grpAddElements As GroupBox
+    Friend WithEvents btnAddImage As Button
+    Friend WithEvents btnAddLogo As Button
+    Friend WithEvents btnDrawLine As Button
+    Friend WithEvents btnAddBarcode As Button
+    Friend WithEvents btnText As Button
+    Friend WithEvents btnDelete As Button
+    Friend WithEvents grpEditing As GroupBox
+    Friend WithEvents btnBold As Button
+    Friend WithEvents btnItalic As Button
+    Friend WithEvents btnUnderline As Button
+    Friend WithEvents btnStrikeOut As Button
+    Friend WithEvents btnBackColor As Button
+    Friend WithEvents cboFontSize As ComboBox
+    Friend WithEvents lblFontSize As Label
+    Friend WithEvents cboFontFamily As ComboBox
+End Class

@@ -1,0 +1,28 @@
+using System.Text;
+using System;
+using System.Linq;
+using System.Text;
+
+namespace Metrics
+{
+    class ChartTop10Recipients : ChartInfo
+    {
+        /// <summary>
+        /// Holds the chart's HTML table; when null, nothing is appended.
+        /// </summary>
+        public string m_exportHtml;
+
+        /// <summary>
+        /// Append the exported HTML of this chart to the report
+        /// </summary>
+        /// <param name="path">Working directory I'm based on</param>
+        public override void SaveChartImage(String path, System.Text.StringBuilder sbHtml, bool fullImagePath)
+        {
+            #region Append the exported HTML
+            // The report receives the stored HTML table in place of an image, so path and
+            // fullImagePath are ignored here.
+            sbHtml.Append(m_exportHtml);
+            #endregion
+        }
+    }
+}
