@@ -10,13 +10,16 @@ namespace DocumentExport
     {
         Unknown = -1,
         Enabled =  1,
-        Disabled = 0
+        Disabled = 0,
+        Auto = -1,
+        Landscape = 1
     }
 
     enum CopyMode
     {
         Single = 1,
-        Multiple = 2
+        Multiple = 2,
+        None = 0
     }
 
     enum ExportMode
@@ -25,6 +28,9 @@ namespace DocumentExport
         Fast = 1,
         Balanced = 2,
         High = 3,
-        Custom = 4
+        Custom = 4,
+        fittopage = 0,
+        actualsize = 1,
+        custom = 2
     }
 }

@@ -1,6 +1,5 @@
 using CommandLine;
 using NetOffice;
-using PdfiumViewer;
 using System.Drawing.Imaging;
 using System.Drawing.Printing;
 
@@ -25,5 +24,16 @@ namespace DocumentExport
         Unspecified = 10,
         Aborted = 11,
         Deferred = 12,
+        otherEx = 1,
+        officeNotExist = 2,
+        noPermission = 3,
+        configFileNotExist = 4,
+        printerListNotExist = 5,
+        wrongFileType = 6,
+        fileNotRight = 7,
+        fileNeedPassword = 8,
+        fileTypeNotRight = 9,
+        printerDriverError = 10,
+        fileNotExist = 11,
     }
 }

@@ -1,4 +1,5 @@
 using BatchPrint;
+using CommandLine;
 using Resources;
 using System;
 using System.Collections.Generic;
