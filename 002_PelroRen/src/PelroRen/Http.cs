@@ -76,6 +76,7 @@ namespace PelroRen
                         filelist.Add(file);
                         line = reader.ReadLine();
                     }
+                    response.Close();
                 }
             }
             return filelist;
@@ -96,6 +97,7 @@ namespace PelroRen
                 cookies = res_response.Cookies;
                 StreamReader reader = new StreamReader(res_response.GetResponseStream());
                 email_valid = reader.ReadToEnd();
+                res_response.Close();
 
                 return email_valid;
             }

@@ -109,7 +109,7 @@ namespace PelroRen
             ds.checkforupd = ini2.linivar("Run", "CheckForUpdates", "5");
             // frequentie zetten  
 
-            ds.checkdated = Convert.ToDateTime(ds.checkdate);
+            ds.checkdated = DateTime.ParseExact(ds.checkdate, "dd-MM-yyyy", System.Globalization.CultureInfo.InvariantCulture);
             
             if (ds.checkforupd == "1") { ds.checkdated = ds.checkdated.AddDays(7); };
             if (ds.checkforupd == "2") { ds.checkdated = ds.checkdated.AddDays(14); };
