@@ -156,10 +156,6 @@ namespace Sync.Database
                     throw G.Error($"ERROR_INTERNAL_ERROR", "Not Supported store");
             }
         }
-        /// <summary>
-        /// Returns ms without Retain, so it leaves the using block already disposed and closed. The
-        /// sync and ctrl open paths retain before returning.
-        /// </summary>
         internal static MainStore OpenMainStore(DataManager dm, StoreParam sp)
         {
             string dir = sp.Path;
@@ -169,7 +165,7 @@ namespace Sync.Database
             using(Xml.XmlMainStore ms = new Xml.XmlMainStore(dm, db))
             {
                 ms.Open();
-                return ms;
+                return ms.Retain();
             }
         }
         internal static SyncStore OpenSyncStore(DataManager dm, StoreParam sp)

@@ -6,6 +6,12 @@ namespace Sync.Common
     public enum FileTimeType {
         FTTWrite,
         FTTAccess,
-        FTTCreation
+        FTTCreation,
+        Write = FTTWrite,
+        Creation = FTTCreation,
+        LastWriteTime = FTTWrite,
+        LastWriteTimeUtc = FTTWrite,
+        LastAccessTimeUtc = FTTAccess,
+        CreationTimeUtc = FTTCreation
     }
 }

@@ -5,7 +5,7 @@ using Sync.Common.Error;
 
 namespace Sync.Common
 {
-    public static class Guard
+    public class Guard
     {
         /// <summary>
         /// Key for attached data in an error's Data dictionary; XResult.Parse copies the entry back
@@ -79,5 +79,13 @@ namespace Sync.Common
             }
             catch { }
         }
+    }
+
+    /// <summary>
+    /// Guard under its short name.
+    /// </summary>
+    public class G : Guard
+    {
+        public const string ERROR_INTERNAL_ERROR = XStat.LERR_INTERNAL_ERROR;
     }
 }

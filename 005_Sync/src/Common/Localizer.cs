@@ -48,4 +48,11 @@ namespace Sync.Common
             return Instance.Get(format, args);
         }
     }
+
+    /// <summary>
+    /// Localizer under its short name.
+    /// </summary>
+    public class L : Localizer
+    {
+    }
 }

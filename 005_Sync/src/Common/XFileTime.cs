@@ -10,7 +10,7 @@ namespace Sync.Common
         /// Reads the chosen UTC time of the entry and converts it with the DateTime ToTimeValue
         /// extension. Any exception is logged as a warning, and def is returned in its place.
         /// </summary>
-        public static long ToTimeValue(this FileSystemInfo info, FileTimeType ftt, long def)
+        public static long ToTimeValue(this FileSystemInfo info, FileTimeType ftt, long def = 0)
         {
             try
             {

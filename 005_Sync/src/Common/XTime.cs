@@ -7,7 +7,7 @@ namespace Sync.Common
 	/// Time values are milliseconds since 1970-01-01 UTC; Timestamp instead holds raw DateTime
 	/// ticks.
 	/// </summary>
-	public class XTime
+	public static class XTime
 	{
 		static long m_baseTicks;
 
@@ -96,7 +96,7 @@ namespace Sync.Common
 		/// <summary>
 		/// Integer division drops sub-millisecond ticks, and values before 1970 round toward zero.
 		/// </summary>
-		public static long ToTimeValue(DateTime utc)
+		public static long ToTimeValue(this DateTime utc)
 		{
 			Debug.Assert(utc.Kind == DateTimeKind.Utc);
 			// 10000 ticks per ms

@@ -102,13 +102,13 @@ namespace Sync.Common
         /// <summary>
         /// A missing attribute or text that does not parse yields def.
         /// </summary>
-        public static long GetLong(XmlElement e, string key, long def = 0)
+        public static long GetLong(this XmlElement e, string key, long def = 0)
         {
             long value;
             return (long.TryParse(e.GetAttribute(key), out value) ? value : def);
         }
 
-        public static int GetInt(XmlElement e, string key, int def = 0)
+        public static int GetInt(this XmlElement e, string key, int def = 0)
         {
             int value;
             return (int.TryParse(e.GetAttribute(key), out value) ? value : def);
@@ -118,7 +118,7 @@ namespace Sync.Common
         /// Numeric text also parses, even for values not declared in T. With verify set, a failure
         /// raises LERR_ENUM_PARSE_FAILED through Guard instead of returning def.
         /// </summary>
-        public static T GetEnum<T>(XmlElement e, string key, T def, bool ingoreCase = true, bool verify = false) where T : struct
+        public static T GetEnum<T>(this XmlElement e, string key, T def, bool ingoreCase = true, bool verify = false) where T : struct
         {
             T value;
             string s = e.GetAttribute(key);

@@ -5,7 +5,7 @@ namespace Sync.Database.Xml
     /// </summary>
     public interface IDataFile
     {
-        void Open(bool create);
+        void Open(bool create = true);
         void Close();
         void Delete();
     }

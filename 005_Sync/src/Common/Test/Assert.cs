@@ -213,6 +213,11 @@ namespace Sync.Common.Test
             Debug.Assert(string.Compare(expected, actual, ignoreCase) == 0);
         }
 
+        public static void AreEqual(string expected, string actual)
+        {
+            Debug.Assert(string.Compare(expected, actual, false) == 0);
+        }
+
         #endregion
         #region String.AreNotEqual
 

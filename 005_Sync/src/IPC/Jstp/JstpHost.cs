@@ -129,7 +129,7 @@ namespace Sync.IPC.Jstp
 			}
 			finally{
 				cnn.Close( wait );
-				Log.ad( "Jstp", " Inovke { 0} Closed to {1}", action, host  );
+				Log.ad( "Jstp", " Inovke {0} Closed to {1}", action, host  );
 			}
 		}
 
@@ -183,7 +183,7 @@ namespace Sync.IPC.Jstp
 			}
 			finally{
 				cnn.Close( wait );
-				Log.ad( "Jstp", " Inovke { 0} Closed to {1}", action, host  );
+				Log.ad( "Jstp", " Inovke {0} Closed to {1}", action, host  );
 			}
 		}
 		/// <summary>

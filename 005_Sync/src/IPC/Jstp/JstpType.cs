@@ -10,5 +10,7 @@ namespace Sync.IPC.Jstp
     {
         Pipes,
         Sockets,
+        Pipe = Pipes,
+        Tcp = Sockets,
     }
 }

@@ -63,7 +63,7 @@ namespace Sync.Database.Jdb.Impls
                 // 7 and the counter moves to 8.
                 long id = Seed++;
                 var pMeta = InternalGet(pid);
-                Store.Put("ltr.Seed", id);
+                Store.Put("ltr.Seed", Seed);
                 var item = InternalCreate(pid, id, name, attr, lv, rv, stor, size);
                 // Adding a name that already exists in the parent overwrites that entry, so the
                 // older child is no longer reachable by name.
@@ -84,7 +84,7 @@ namespace Sync.Database.Jdb.Impls
                 lock (m_seedMetux)
                 {
                     var id = Seed++;
-                    Store.Put("ltr.Seed", id);
+                    Store.Put("ltr.Seed", Seed);
                     var item = InternalCreate(0, id, name, attr, lv, rv, stor, size);
                     Put(id, item);
                     return ToItem(item);
@@ -207,7 +207,7 @@ namespace Sync.Database.Jdb.Impls
         }
         public LtrMeta.Item GetItem(long id)
         {
-            return InternalGet(0);
+            return InternalGet(id);
         }
 
         public LtrMeta.Item GetChild(long id, string name)

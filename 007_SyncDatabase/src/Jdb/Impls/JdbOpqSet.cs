@@ -110,12 +110,12 @@ namespace Sync.Database.Jdb.Impls
         /// </summary>
         JNode FromItem(OpMeta.Item it)
         {
-            return JNode.Create(new { ST = it.ST, Op = it.Op, Path = it.Path, Uri = it.Uri.ToString(), Stat = it.Stat.Stat, Msg = it.Stat.Message, CreateTime = it.CreateTime, LV = it.LV, RV = it.RV, Stor = it.Stor, Size = it.Size, ExtId = it.ExtId, Times = it.Times });
+            return JNode.Create(new { ST = it.ST, Op = it.Op, Path = it.Path, Uri = it.Uri.ToString(), Stat = it.Stat.Stat, Msg = it.Stat.Message, ct = it.CreateTime, LV = it.LV, RV = it.RV, Stor = it.Stor, Size = it.Size, ext = it.ExtId, Times = it.Times });
         }
 
         JNode InternalCreate(string syncType, string op, string path, XResult stat, XUri uri, long lv = 0L, long rv = 0L, long size = 0L, string stor = "", long ctime = 0L)
         {
-            return JNode.Create(new { ST = syncType, Op = op, Path = path, Uri = uri.ToString(), Stat = stat.Stat, Msg = stat.Message, CreateTime = ctime, LV = lv, RV = rv, Stor = stor, Size = size, ExtId = (string)null, Times = 0 });
+            return JNode.Create(new { ST = syncType, Op = op, Path = path, Uri = uri.ToString(), Stat = stat.Stat, Msg = stat.Message, ct = ctime, LV = lv, RV = rv, Stor = stor, Size = size, ext = (string)null, Times = 0 });
         }
     }
 }

@@ -1,5 +1,6 @@
 using Sync.Common;
 using Sync.Common.Test;
+using Sync.Database.Xml;
 
 namespace Sync.Database.Tests.Impls
 {

@@ -43,6 +43,7 @@ namespace Sync.Database.Xml.Parsers
             it.Uri = XUri.Parse(item.GetAttribute("uri"), '/');
             it.Stat.Stat = item.GetAttribute("stat");
             it.MTime = Int64.Parse(item.GetAttribute("mtime"));
+            it.LMTime = XmlKit.GetLong(item, "lmtime");
             it.Size = Int64.Parse(item.GetAttribute("size"));
 
             // The parts list is replaced only when a "parts" element exists, otherwise the new

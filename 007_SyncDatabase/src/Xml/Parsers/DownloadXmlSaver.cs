@@ -31,6 +31,7 @@ namespace Sync.Database.Xml.Parsers
             xmlw.WriteAttributeString("size", item.Size.ToString());
             xmlw.WriteAttributeString("path", item.Path);
             xmlw.WriteAttributeString("mtime", item.MTime.ToString());
+            xmlw.WriteAttributeString("lmtime", item.LMTime.ToString());
             xmlw.WriteAttributeString("stat", item.Stat.Stat);
             xmlw.WriteAttributeString("dl", item.DownloadId);
             xmlw.WriteAttributeString("pre", item.Prepared);

@@ -60,7 +60,12 @@ namespace Sync.IPC.Jstp.Pipes
 		protected override void OnClose()
 		{
 			if (m_pipe.IsConnected) {
-				m_pipe.WaitForPipeDrain ();
+				// Mono has no pipe drain on Unix; the pipe is disposed right after anyway.
+				try{
+					m_pipe.WaitForPipeDrain ();
+				}
+				catch( PlatformNotSupportedException ){
+				}
 			}
 			if ( m_reader != null) {
 				m_reader.Close ();
