@@ -112,11 +112,9 @@ namespace Calvinor.Office
                 OpenApp();
                 if (App == null)
                     return false;
-                // Compares the requested path with book.Name, which is only the file name. A full
-                // path only matches when the caller passes a bare name.
                 foreach (Excel.Workbook book in App.Workbooks)
                 {
-                    if (path == book.Name)
+                    if (path == book.FullName)
                     {
                         Path = path;
                         App.Visible = true;

@@ -247,8 +247,7 @@ namespace Calvinor.Office
                 // A monitor created here gets an empty id and is only tracked if the file is found
                 // open. Unknown suffixes throw and return false.
                 OfficeMonitor monitor = GetMonitor("", path);
-                // The monitor is looked up by path, but the open check searches for info.
-                bool ret = monitor.CheckFileIsOpen(info);
+                bool ret = monitor.CheckFileIsOpen(path);
                 if (ret)
                 {
                     ListMonitor.Add(monitor);

@@ -109,7 +109,7 @@ namespace Calvinor.Office
                 if (App == null)
                     return false;
                 WorkBranch = App.Presentations;
-                Doc = WorkBranch.Open(path, false, readOnly);
+                Doc = WorkBranch.Open(path, readOnly, false);
                 App.Visible = NetOffice.OfficeApi.Enums.MsoTriState.msoTrue;
                 App.Activate();
                 Path = path;
