@@ -1,0 +1,61 @@
+// Stand-in for Excel as an add-in sees it: the application object Excel hands over, its active workbook and its printer.
+using System.Drawing.Printing;
+using System.IO;
+
+namespace NetOffice.ExcelApi
+{
+    public partial class _Application : COMObject
+    {
+        public _Application(COMObject parentObject, object comProxy) : base(parentObject, comProxy) { }
+
+        public Application Application { get { return (Application)UnderlyingObject; } }
+    }
+
+    public partial class Application : _Application
+    {
+        public Application() : base(null, null) { }
+
+        public Application(COMObject parentObject, object comProxy) : base(parentObject, comProxy) { }
+
+        /// <summary>
+        /// Excel names a printer with its port, e.g. "Name on Ne01:".
+        /// </summary>
+        public string ActivePrinter { get; set; } = new PrinterSettings().PrinterName;
+
+        /// <summary>
+        /// The workbook opened last; it prints to this application's active printer.
+        /// </summary>
+        public Workbook ActiveWorkbook
+        {
+            get
+            {
+                Workbooks.Active.Application = this;
+                return Workbooks.Active;
+            }
+        }
+    }
+
+    public partial class Workbooks
+    {
+        internal Workbook Active;
+
+        public Workbook Open(string Filename)
+        {
+            Active = Open(Filename, null);
+            Active.FullName = Path.GetFullPath(Filename);
+            return Active;
+        }
+    }
+
+    public partial class Workbook
+    {
+        public Application Application { get; internal set; }
+
+        public string FullName { get; internal set; }
+
+        public void PrintOut()
+        {
+            Package.PrintTo(Application.ActivePrinter);
+        }
+    }
+}
