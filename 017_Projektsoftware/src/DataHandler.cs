@@ -908,7 +908,10 @@ namespace Projektsoftware
                     {
                         InSettings = USB.GetT3Settings();
                     }
-                    return WriteSingleUSBStick(Filename, USB, InMPCreator, InSettings, DirectSave);
+                    if (!WriteSingleUSBStick(Filename, USB, InMPCreator, InSettings, DirectSave))
+                    {
+                        return false;
+                    }
                 }
             }
             return true;

@@ -136,6 +136,8 @@ namespace Projektsoftware
 
         private void MPCreator_Resize(object sender, EventArgs e)
         {
+            // Mono scales the control inside InitializeComponent, before Init has made the pattern.
+            if (Pattern == null) return;
             Panel.Size = this.Size;
 
             LabelDevice.Location = new Point(LabelDevice.Location.X, LabelPreMP.Location.Y + LabelPreMP.Height / 2 - LabelDevice.Height / 2);

@@ -1015,8 +1015,8 @@ namespace Projektsoftware
                     this.UpdatePreview(false);
                }
 
-               // Ctrl+N adds an empty measurement procedure only on tab index 3.
-               if (e.Control && e.KeyCode == Keys.N && Tabs.SelectedIndex == 3)
+               // Ctrl+N adds an empty measurement procedure only on the procedure creator's tab.
+               if (e.Control && e.KeyCode == Keys.N && Tabs.SelectedIndex == (int)TabControlIdx.PrepareMeasurements)
                {
                     this.MPCreator.AddEmptyMeasProc();
                }

@@ -71,6 +71,12 @@ namespace Projektsoftware
 
         private void CreateEmptyUSBStick()
         {
+            // An empty T3 file for the device chosen in the procedure creator, in a folder the user picks.
+            Device MyDevice = MPCreator.GetSelectedDevice();
+            if (MyDevice != null && MyFolderBrowser.ShowDialog() == DialogResult.OK)
+            {
+                MyDataHandler.CreateNewMPT3File(Path.Combine(MyFolderBrowser.SelectedPath, "MIT-SCAN-T3_" + MyDevice.DeviceNo.Trim() + ".T3"), MyDevice.DeviceNo, new List<T3MeasProc>());
+            }
         }
 
         private void MenuSync_DropDownItemClicked(object sender, ToolStripItemClickedEventArgs e)

@@ -147,7 +147,6 @@ namespace Projektsoftware
             SetStatus(MyResources.GetString("IDS_TRM_READY"));
         }
 
-        private delegate void ReadProcCallback(string FilePath, string InFriendlyName);
         private void ReadProc(string FilePath, string InFriendlyName) {
             if (this.InvokeRequired) {
                 ReadProcCallback d = new ReadProcCallback(ReadProc);
@@ -254,7 +253,6 @@ namespace Projektsoftware
         }
 
 
-        private delegate void NewDataCallback();
         private void NewData() {
             try {
                 if ((ComboDevice.InvokeRequired) || (BtnSynchronize.InvokeRequired)) {
@@ -466,7 +464,7 @@ namespace Projektsoftware
 
                     if (MyT3FileSelect != null) {
                         if (MyT3FileSelect.T3Devs.Count > 0) { 
-                            if (MyT3FileSelect.ShowDialog() == DialogResult.OK) {
+                            if ((DialogResult)this.Invoke(new Func<DialogResult>(MyT3FileSelect.ShowDialog)) == DialogResult.OK) {
 
                                 GeneralSettings AllGeneralSettings = new GeneralSettings();
                                 List<AvailableT3File> AryInput = MyT3FileSelect.GetSelectedT3Files();
@@ -509,7 +507,6 @@ namespace Projektsoftware
             return false;
         }
 
-        private delegate void DeviceValidatedCallback(string DeviceNo, string InPath, string InFriendlyName);
         private void DeviceValidated(string DeviceNo, string InPath, string InFriendlyName) {
             if (this.InvokeRequired) {
                 DeviceValidatedCallback d = new DeviceValidatedCallback(DeviceValidated);

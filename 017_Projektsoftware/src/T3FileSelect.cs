@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Reflection;
 using System.Windows.Forms;
+using MIT_SCAN_TX_Lib;
 
 namespace Projektsoftware
 {

@@ -1,5 +1,6 @@
 using System;
 using System.Windows.Forms;
+using MIT_SCAN_TX_Lib;
 
 namespace Projektsoftware
 {

@@ -74,7 +74,7 @@ namespace Metrics
             sbHtml.Append("</td></tr>");
             sbHtml.Append("<tr><td><img src=\"");
             if (fullImagePath)
-                sbHtml.Append(path + '\\');
+                sbHtml.Append(path + Path.DirectorySeparatorChar);
             sbHtml.Append(m_chartFileName);
             sbHtml.Append("\"></td></tr>");
         }

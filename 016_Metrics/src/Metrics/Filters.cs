@@ -37,6 +37,13 @@ namespace Metrics
         private DateTime m_to;
         private string m_filterDesc;
 
+        public TimeIntervalFilter(DateTime from, DateTime to, string filterDesc)
+        {
+            m_from = from;
+            m_to = to;
+            m_filterDesc = filterDesc;
+        }
+
         public override void AddFilter(StringBuilder cmd)
         {
             // Half-open interval: an email stamped exactly at m_to is excluded.
@@ -73,6 +80,11 @@ namespace Metrics
     public class HourFilter : EmailsFilter
     {
         private int m_hour;
+
+        public HourFilter(int hour)
+        {
+            m_hour = hour;
+        }
 
         public override void AddFilter(StringBuilder cmd)
         {
@@ -121,6 +133,11 @@ namespace Metrics
     {
         private int m_weekday;
 
+        public WeekdayFilter(int weekday)
+        {
+            m_weekday = weekday;
+        }
+
         public override void AddFilter(StringBuilder cmd)
         {
             // %w counts Sunday as 0, which matches DayOfWeek, so the same number drives both the
@@ -145,6 +162,14 @@ namespace Metrics
         private string m_nameAndEmailAddress;
         private string m_emailAddressFilter;
         private bool m_sent;
+
+        public EmailAddressFilter(string nameAndEmailAddress, bool sent)
+        {
+            m_nameAndEmailAddress = nameAndEmailAddress;
+            m_sent = sent;
+            // The name is matched anywhere in the sender or the list of recipients
+            m_emailAddressFilter = "%" + nameAndEmailAddress + "%";
+        }
 
         public override void AddFilter(StringBuilder cmd)
         {
@@ -180,6 +205,11 @@ namespace Metrics
     {
         private string m_search;
 
+        public TextFilter(string search)
+        {
+            m_search = search;
+        }
+
         public override void AddFilter(StringBuilder cmd)
         {
             cmd.Append("(T1.Subject COLLATE NOCASE LIKE @search OR Sender COLLATE NOCASE LIKE @search OR T2.Recipients COLLATE NOCASE LIKE @search)");
@@ -208,6 +238,12 @@ namespace Metrics
     public class ConversationLengthFilter : EmailsFilter
     {
         private int m_length;
+
+        public ConversationLengthFilter(int length)
+        {
+            m_length = length;
+        }
+
         /// <summary>
         /// The predicate uses T4, so the query has to join the per-thread statistics.
         /// </summary>
@@ -234,6 +270,14 @@ namespace Metrics
         private int m_min;
         private int m_max;
         private string m_description;
+
+        public ReplyStatsFilter(int min, int max, string description)
+        {
+            m_min = min;
+            m_max = max;
+            m_description = description;
+        }
+
         public override bool NeedsThreadInfo()
         { return true; }
 
@@ -265,6 +309,13 @@ namespace Metrics
         int m_max;
         string m_description;
 
+        public WordStatsFilter(int min, int max, string description)
+        {
+            m_min = min;
+            m_max = max;
+            m_description = description;
+        }
+
         public override void AddFilter(StringBuilder cmd)
         {
             // Both ends inclusive here, unlike the half-open ranges used for reply and age.
@@ -294,6 +345,13 @@ namespace Metrics
         int m_min;
         int m_max;
         string m_description;
+
+        public EmailsAgeFilter(int min, int max, string description)
+        {
+            m_min = min;
+            m_max = max;
+            m_description = description;
+        }
 
         public override void AddFilter(StringBuilder cmd)
         {

@@ -56,6 +56,24 @@ namespace Metrics
             }
         }
 
+        /// <summary>
+        /// The window of one report; it opens where it was closed last.
+        /// </summary>
+        public unsafe MetricsForm(CMetricsReportImpl* pReport)
+        {
+            m_pReport = pReport;
+            InitializeComponent();
+
+            if (Utils.GetInterfaceSetting("MetricsFormWidth", null) != null)
+            {
+                StartPosition = FormStartPosition.Manual;
+                Bounds = new System.Drawing.Rectangle((int)Utils.GetInterfaceSetting("MetricsFormLeft", 0), (int)Utils.GetInterfaceSetting("MetricsFormTop", 0),
+                    (int)Utils.GetInterfaceSetting("MetricsFormWidth", 0), (int)Utils.GetInterfaceSetting("MetricsFormHeight", 0));
+            }
+            if ((int)Utils.GetInterfaceSetting("MetricsFormMaximized", 0) == 1)
+                WindowState = FormWindowState.Maximized;
+        }
+
         private void DisposeComponents()
         {
             System.ComponentModel.IContainer components = this.components;
@@ -129,7 +147,7 @@ namespace Metrics
             // saveFileDialog
             // 
             this.saveFileDialog.DefaultExt = "xlsx";
-            this.saveFileDialog.Filter = "Bells & Whistles metrics report with email data|*.bwmdb|Microsoft Excel Worksheet|*.xlsx|HTML file|*.html";
+            this.saveFileDialog.Filter = "Microsoft Excel Worksheet|*.xlsx|HTML file|*.html";
             this.saveFileDialog.Title = "Save report";
             // 
             // backgroundExcelExport
@@ -294,6 +312,59 @@ namespace Metrics
         private void btnExit_Click(object sender, EventArgs e)
         {
             Close();
+        }
+
+        /// <summary>
+        /// Saves the report in the chosen type: 1 as an Excel workbook, in the background, 2 as
+        /// HTML with the chart images beside it.
+        /// </summary>
+        private unsafe void btnSaveReport_Click(object sender, EventArgs e)
+        {
+            if (saveFileDialog.ShowDialog(this) != DialogResult.OK)
+                return;
+
+            m_lastSaveType = saveFileDialog.FilterIndex;
+            string file = saveFileDialog.FileName;
+
+            if (m_lastSaveType == 1)
+            {
+                if (!reportViewer.PrepareExcelExport())
+                    return;
+
+                reportViewer.ResetExportProgress();
+                Application.UseWaitCursor = true;
+                btnSaveReport.Enabled = false;
+                exportProgress.Value = 0;
+                lblExportProgress.Visible = true;
+                exportProgress.Visible = true;
+                backgroundExcelExport.RunWorkerAsync(file);
+            }
+            else
+            {
+                reportViewer.ExportReportAsHtml(file, false, m_pReport);
+            }
+        }
+
+        /// <summary>
+        /// Exports the HTML report to a folder of its own, with the full paths of its images, and
+        /// hands it to Outlook as a new mail.
+        /// </summary>
+        private unsafe void btnEmailReport_Click(object sender, EventArgs e)
+        {
+            string folder = System.IO.Path.Combine(System.IO.Path.GetTempPath(), string.Format("MetricsReport{0:yyyyMMddHHmmssfff}", DateTime.Now));
+            System.IO.Directory.CreateDirectory(folder);
+            string file = System.IO.Path.Combine(folder, "MetricsReport.html");
+
+            if (!reportViewer.ExportReportAsHtml(file, true, m_pReport))
+                return;
+
+            using (NetOffice.OutlookApi.Application outlook = new NetOffice.OutlookApi.Application())
+            {
+                NetOffice.OutlookApi.MailItem mail = (NetOffice.OutlookApi.MailItem)outlook.CreateItem(NetOffice.OutlookApi.Enums.OlItemType.olMailItem);
+                mail.Subject = Text;
+                mail.HTMLBody = System.IO.File.ReadAllText(file);
+                mail.Display();
+            }
         }
 
         private void backgroundExcelExport_DoWork(object sender, DoWorkEventArgs e)

@@ -14,6 +14,9 @@ using System.Windows.Forms;
 using System.Windows.Forms.DataVisualization.Charting;
 using Microsoft.Win32;
 using System.IO;
+using System.Globalization;
+using System.Linq;
+using System.Net;
 using Range = NetOffice.ExcelApi.Range;
 using Sheets = NetOffice.ExcelApi.Sheets;
 using _Worksheet = NetOffice.ExcelApi._Worksheet;
@@ -185,6 +188,13 @@ namespace Metrics
             while (num < array.Length)
             {
                 ChartInfo chartInfo = array[num];
+                // As for the HTML export, a chart whose tab was never selected is built first,
+                // here on the window's thread, so its controls hold their values.
+                if (chartInfo.m_enabled && !chartInfo.m_initialized)
+                {
+                    chartInfo.m_init();
+                    chartInfo.m_initialized = true;
+                }
                 if (chartInfo.m_enabled && !chartInfo.PrepareExcelExport())
                 {
                     this.tabs.SelectTab(chartInfo.m_tabHost);
@@ -369,12 +379,17 @@ namespace Metrics
         }
 
         /// <summary>
-        /// Begin and end pointers sit next to each other in the block, so the end pointer is read 4
-        /// bytes after the begin pointer. That 4 only holds when a pointer is 4 bytes wide.
+        /// The item count sits 8 bytes after the begin pointer, so the end is found the same way
+        /// whether a pointer is 4 or 8 bytes wide.
         /// </summary>
         private unsafe byte* GetTopItemsEnd(int offset)
         {
-            return *(byte**)((byte*)this.m_pStats + offset + 4);
+            return this.GetTopItemsBegin(offset) + 28 * this.GetListCount(offset);
+        }
+
+        private unsafe int GetListCount(int offset)
+        {
+            return *(int*)((byte*)this.m_pStats + offset + 8);
         }
 
         /// <summary>
@@ -579,6 +594,10 @@ namespace Metrics
                 listViewItem2.SubItems.Add(string.Format("{0}", GetTopItemCount(item)));
                 this.topRecipients.Items.Add(listViewItem2);
             }
+            StringBuilder html = new StringBuilder();
+            this.AppendTopItemsHtml(html, "Top Email Addresses - Received", 636);
+            this.AppendTopItemsHtml(html, "Top Email Addresses - Sent", 624);
+            ((ChartTopRecipients)this.m_charts[3]).m_exportHtml = html.ToString();
         }
 
         private unsafe void TopRecipientsExcelExport(_Worksheet sheet, BackgroundWorker worker, ChartInfo ci)
@@ -638,6 +657,9 @@ namespace Metrics
             {
                 items.Add(GetTopItemName(item)).SubItems.Add(string.Format("{0}", GetTopItemCount(item)));
             }
+            StringBuilder html = new StringBuilder();
+            this.AppendTopItemsHtml(html, "Top Categories", 612);
+            ((ChartTopCategories)this.m_charts[4]).m_exportHtml = html.ToString();
         }
 
         private unsafe void TopCategoriesExcelExport(_Worksheet sheet, BackgroundWorker worker, ChartInfo ci)
@@ -2252,6 +2274,541 @@ namespace Metrics
                     this.raise_FilterChanged(this, metricsFilterChangedEventArgs);
                 }
             }
+        }
+
+        /// <summary>
+        /// Shows the summary of the statistics and builds the charts in tab order. The first tab's
+        /// chart is drawn at once, as no Selecting event comes for it.
+        /// </summary>
+        public unsafe void SetMetricsStats(CMetricsStats* pStats)
+        {
+            this.m_pStats = pStats;
+            this.period.Text = this.GetStatsValue(4) == 0 ? "N/A" : string.Format("{0:d} - {1:d}", CMetricsReportImpl.LocalTime(this.GetStatsValue(0)), CMetricsReportImpl.LocalTime(this.GetStatsValue(4)));
+            this.lblTotalEmailsSent.Text = string.Format("Total emails sent: {0}", this.GetStatsValue(396));
+            this.lblTotalEmailsReceived.Text = string.Format("Total emails received: {0}", this.GetStatsValue(392));
+            this.lblBusiestHour.Text = this.GetBusiestHour();
+            this.lblBusiestDay.Text = this.GetBusiestDay();
+            this.lblFilters.Text = std.wstring.Read((std.wstring*)((byte*)pStats + 328));
+            this.m_charts = new ChartInfo[]
+            {
+                new ChartTraffic(true, this.traffic, "traffic", "Traffic", this.tabTraffic, this.InitializeTraffic, this.TrafficExcelExport, this.cbTrafficTimeUnit, this.cbUseTimeUnitExport),
+                new ChartInfo(true, this.dailyTraffic, "dailyTraffic", "Day Hours Traffic", this.tabDailyTraffic, this.InitializeDailyTraffic, this.DailyTrafficExcelExport),
+                new ChartInfo(true, this.weeklyTraffic, "weeklyTraffic", "Week Days Traffic", this.tabWeeklyTraffic, this.InitializeWeeklyTraffic, this.WeeklyTrafficExcelExport),
+                new ChartTopRecipients(true, null, "topRecipients", "Top Email Addresses", this.tabTopPeople, this.InitializeTopRecipients, this.TopRecipientsExcelExport),
+                new ChartTopCategories(true, null, "topCategories", "Top Categories", this.tabTopCategories, this.InitializeTopCategories, this.TopCategoriesExcelExport),
+                new ChartInfo(true, this.conversationStats, "conversationStats", "Conversation Stats", this.tabConvesationStats, this.InitializeConversationStats, this.ConversationStatsExcelExport),
+                new ChartReplyStats(true, this.replyStats, "replyStats", "Reply Stats", this.tabReplyStats, this.InitializeReplyStats, this.ReplyStatsExcelExport,
+                    this.cbExcelProcessedReplyStats, this.cbReplyStatsTimeUnit, this.txtReplyStatsIncrement, this.cbReplyStatsTotalsType),
+                new ChartInfo(true, this.wordStats, "wordStats", "Word Stats", this.tabWordStats, this.InitializeWordStats, this.WordStatsExcelExport),
+                new ChartEmailsAge(true, this.emailsAge, "emailsAge", "Emails Age", this.tabEmailsAge, this.InitializeEmailsAge, this.EmailsAgeExcelExport,
+                    this.cbEmailsAgeTimeUnit, this.txtEmailsAgeIncrement)
+            };
+            for (int i = 0; i < this.m_charts.Length; i++)
+            {
+                this.m_charts[i].m_tabHost.Tag = i;
+            }
+            // The summary sheet and each chart's sheet add 100 each
+            this.m_maxExcelExportProgress = (this.m_charts.Length + 1) * 100;
+            this.m_charts[0].m_init();
+            this.m_charts[0].m_initialized = true;
+        }
+
+        private string GetBusiestHour()
+        {
+            int busiest = -1;
+            for (int hour = 0; hour < 24; hour++)
+            {
+                if (this.GetStatsValue(8 + hour * 4) + this.GetStatsValue(104 + hour * 4) > (busiest < 0 ? 0 : this.GetStatsValue(8 + busiest * 4) + this.GetStatsValue(104 + busiest * 4)))
+                    busiest = hour;
+            }
+            return busiest < 0 ? "N/A" : DateTime.Today.AddHours(busiest).ToString("h tt", CultureInfo.InvariantCulture);
+        }
+
+        private string GetBusiestDay()
+        {
+            int busiest = -1;
+            for (int day = 0; day < 7; day++)
+            {
+                if (this.GetStatsValue(204 + day * 4) + this.GetStatsValue(300 + day * 4) > (busiest < 0 ? 0 : this.GetStatsValue(204 + busiest * 4) + this.GetStatsValue(300 + busiest * 4)))
+                    busiest = day;
+            }
+            return busiest < 0 ? "N/A" : ((DayOfWeek)busiest).ToString();
+        }
+
+        /// <summary>
+        /// Sheet 1: the figures shown above the charts.
+        /// </summary>
+        private void ExcelExportMetricsStats(_Worksheet sheet, BackgroundWorker worker)
+        {
+            sheet.Name = "Summary";
+            Range cells = sheet.Cells;
+            Range title = cells[1, 1];
+            title.Value = "My Metrics";
+            title.Characters.Font.Bold = true;
+            title.Characters.Font.Size = 14;
+            object[,] rows =
+            {
+                { "From", CMetricsReportImpl.LocalTime(this.GetStatsValue(0)).ToString("d") },
+                { "To", CMetricsReportImpl.LocalTime(this.GetStatsValue(4)).ToString("d") },
+                { "Total emails sent", this.GetStatsValue(396) },
+                { "Total emails received", this.GetStatsValue(392) },
+                { "Busiest hour", this.GetBusiestHour() },
+                { "Busiest day", this.GetBusiestDay() }
+            };
+            for (int i = 0; i < rows.GetLength(0); i++)
+            {
+                cells[i + 3, 1].Value = rows[i, 0];
+                cells[i + 3, 2].Value = rows[i, 1];
+            }
+            sheet.Range("A1:B10").Columns.AutoFit();
+            this.ReportExcelExportProgress(worker);
+        }
+
+        private void ReportExcelExportProgress(BackgroundWorker worker)
+        {
+            int progress = this.m_crtExcelExportProgress + 100;
+            this.m_crtExcelExportProgress = progress;
+            worker.ReportProgress(progress * 100 / this.m_maxExcelExportProgress);
+        }
+
+        private unsafe void AppendTopItemsHtml(StringBuilder sb, string title, int offset)
+        {
+            sb.Append("<tr><td style='font-family:Trebuchet MS;font-size:1.5em;text-align:center;padding:20px 0 20px 0'>");
+            sb.Append(title);
+            sb.Append("</td></tr><tr><td><table style='margin:auto'>");
+            byte* end = this.GetTopItemsEnd(offset);
+            for (byte* item = this.GetTopItemsBegin(offset); item != end; item += 28)
+            {
+                sb.AppendFormat("<tr><td>{0}</td><td style='text-align:right'>{1}</td></tr>", WebUtility.HtmlEncode(GetTopItemName(item)), GetTopItemCount(item));
+            }
+            sb.Append("</table></td></tr>");
+        }
+
+        /// <summary>
+        /// A local time from hours since 1970-01-01 as the statistics count them.
+        /// </summary>
+        private static DateTime GetTrafficHour(int hour)
+        {
+            return new DateTime(1970, 1, 1, 0, 0, 0, DateTimeKind.Local).AddHours(hour);
+        }
+
+        /// <summary>
+        /// The first hour of a traffic data point. The first day, week (from Sunday) and month
+        /// start at the first e-mail's hour.
+        /// </summary>
+        private int GetTrafficBucketStart(int index, TrafficTimeUnit unit)
+        {
+            switch (unit)
+            {
+                case TrafficTimeUnit.Hours:
+                    return this.m_trafficMinHour + index;
+                case TrafficTimeUnit.Days:
+                    return index == 0 ? this.m_trafficMinHour : this.m_trafficMinHour + this.m_trafficFirstDayHours + (index - 1) * 24;
+                case TrafficTimeUnit.Weeks:
+                    return index == 0 ? this.m_trafficMinHour : this.m_trafficMinHour + this.m_trafficFirstWeekHours + (index - 1) * 168;
+                default:
+                    int hour = this.m_trafficMinHour;
+                    for (int i = 0; i < index && i < this.m_trafficMonths.Length; i++)
+                        hour += this.m_trafficMonths[i];
+                    return hour;
+            }
+        }
+
+        /// <summary>
+        /// Sums the hourly counts of one data point; false past the last e-mail.
+        /// </summary>
+        private unsafe bool GetTrafficCounts(int index, TrafficTimeUnit unit, out int sent, out int received)
+        {
+            sent = received = 0;
+            int start = this.GetTrafficBucketStart(index, unit);
+            int end = Math.Min(this.GetTrafficBucketStart(index + 1, unit), this.m_trafficMaxHour + 1);
+            int* hours = (int*)this.GetTopItemsBegin(232);
+            for (int hour = start; hour < end; hour++)
+            {
+                sent += hours[(hour - this.m_trafficMinHour) * 2];
+                received += hours[(hour - this.m_trafficMinHour) * 2 + 1];
+            }
+            return start <= this.m_trafficMaxHour;
+        }
+
+        private void InitializeTraffic()
+        {
+            this.m_trafficMinHour = this.GetStatsValue(244);
+            this.m_trafficMaxHour = this.m_trafficMinHour + this.GetListCount(232) - 1;
+            DateTime first = GetTrafficHour(this.m_trafficMinHour);
+            this.m_trafficFirstDayHours = 24 - first.Hour;
+            this.m_trafficFirstWeekHours = (7 - (int)first.DayOfWeek) * 24 - first.Hour;
+            List<int> months = new List<int>();
+            for (DateTime month = first; month <= GetTrafficHour(this.m_trafficMaxHour); )
+            {
+                DateTime next = new DateTime(month.Year, month.Month, 1).AddMonths(1);
+                months.Add((int)(next - month).TotalHours);
+                month = next;
+            }
+            this.m_trafficMonths = months.ToArray();
+            this.cbTrafficTimeUnit.Items.AddRange(new object[] { "hours", "days", "weeks", "months" });
+            this.cbUseTimeUnitExport.Checked = (int)Utils.GetInterfaceSetting("MetricsTrafficUnitExcelExport", 1) != 0;
+            // A stored index outside the list falls back to days; setting it draws the chart.
+            int timeUnit = (int)Utils.GetInterfaceSetting("MetricsTrafficUnit", 1);
+            this.cbTrafficTimeUnit.SelectedIndex = timeUnit < 0 || timeUnit >= this.cbTrafficTimeUnit.Items.Count ? 1 : timeUnit;
+        }
+
+        private void UpdateTrafficStats()
+        {
+            TrafficTimeUnit unit = (TrafficTimeUnit)this.cbTrafficTimeUnit.SelectedIndex;
+            DataPointCollection received = this.traffic.Series["Received"].Points;
+            received.SuspendUpdates();
+            DataPointCollection sent = this.traffic.Series["Sent"].Points;
+            sent.SuspendUpdates();
+            received.Clear();
+            sent.Clear();
+            int sentCount, receivedCount;
+            for (int index = 0; this.GetTrafficCounts(index, unit, out sentCount, out receivedCount); index++)
+            {
+                received.Add(new DataPoint(index, receivedCount));
+                sent.Add(new DataPoint(index, sentCount));
+            }
+            this.m_lastTrafficDataPointTooltip = -1;
+            received.ResumeUpdates();
+            sent.ResumeUpdates();
+        }
+
+        private string GetTrafficLabel(double position, TrafficTimeUnit unit)
+        {
+            DateTime start = GetTrafficHour(this.GetTrafficBucketStart((int)position, unit));
+            switch (unit)
+            {
+                case TrafficTimeUnit.Hours:
+                    return start.ToString("g");
+                case TrafficTimeUnit.Days:
+                    return start.ToString("d");
+                case TrafficTimeUnit.Weeks:
+                    return string.Format("week of {0:d}", start);
+                default:
+                    return start.ToString("MMM yyyy");
+            }
+        }
+
+        private void traffic_GetToolTipText(object sender, ToolTipEventArgs e)
+        {
+            if (e.HitTestResult.ChartElementType != ChartElementType.DataPoint)
+                return;
+            int index = e.HitTestResult.PointIndex;
+            // The text is built once a data point, as the mouse moves over it
+            if (index != this.m_lastTrafficDataPointTooltip)
+            {
+                this.m_lastTrafficDataPointTooltip = index;
+                this.m_lastTrafficTooltip = string.Format("{0}\nReceived: {1}\nSent: {2}", this.GetTrafficLabel(index, (TrafficTimeUnit)this.cbTrafficTimeUnit.SelectedIndex),
+                    this.traffic.Series["Received"].Points[index].YValues[0], this.traffic.Series["Sent"].Points[index].YValues[0]);
+            }
+            e.Text = this.m_lastTrafficTooltip;
+        }
+
+        private void traffic_MouseClick(object sender, MouseEventArgs e)
+        {
+            int num = (int)this.traffic.ChartAreas[0].CursorX.Position;
+            if (num >= 0 && num < this.traffic.Series[0].Points.Count)
+            {
+                TrafficTimeUnit unit = (TrafficTimeUnit)this.cbTrafficTimeUnit.SelectedIndex;
+                DateTime from = GetTrafficHour(this.GetTrafficBucketStart(num, unit));
+                DateTime to = GetTrafficHour(this.GetTrafficBucketStart(num + 1, unit));
+                string description = string.Format("between {0:g} and {1:g}", from, to);
+                this.raise_FilterChanged(this, new MetricsFilterChangedEventArgs(new TimeIntervalFilter(from, to, description)));
+            }
+        }
+
+        private void TrafficExcelExport(_Worksheet sheet, BackgroundWorker worker, ChartInfo ci)
+        {
+            ChartTraffic chartTraffic = (ChartTraffic)ci;
+            TrafficTimeUnit unit = chartTraffic.m_bUseTimeUnitExport ? (TrafficTimeUnit)chartTraffic.m_timeUnit : TrafficTimeUnit.Hours;
+            sheet.Name = "Traffic";
+            Range cells = sheet.Cells;
+            cells[1, 2].Value = "Received";
+            cells[1, 3].Value = "Sent";
+            int row = 2;
+            int sent, received;
+            for (int index = 0; this.GetTrafficCounts(index, unit, out sent, out received); index++, row++)
+            {
+                cells[row, 1].Value = this.GetTrafficLabel(index, unit);
+                cells[row, 2].Value = received;
+                cells[row, 3].Value = sent;
+            }
+            if (row > 2)
+                Utils.CreateExcelChart(sheet, XlChartType.xlLine, "Traffic", sheet.Range(string.Format("A2:C{0}", row - 1)), "Received", "Sent", "Number of messages", null);
+            this.ReportExcelExportProgress(worker);
+        }
+
+        private void WeeklyTrafficExcelExport(_Worksheet sheet, BackgroundWorker worker, ChartInfo ci)
+        {
+            sheet.Name = "Week Days Traffic";
+            Range cells = sheet.Cells;
+            cells[1, 2].Value = "Received";
+            cells[1, 3].Value = "Sent";
+            for (int day = 0; day < 7; day++)
+            {
+                cells[day + 2, 1].Value = ((DayOfWeek)day).ToString();
+                cells[day + 2, 2].Value = this.GetStatsValue(300 + day * 4);
+                cells[day + 2, 3].Value = this.GetStatsValue(204 + day * 4);
+            }
+            Utils.CreateExcelChart(sheet, XlChartType.xlColumnClustered, "Week Days Traffic", sheet.Range("A2:C8"), "Received", "Sent", "Number of messages", null);
+            this.ReportExcelExportProgress(worker);
+        }
+
+        private void InitializeConversationStats()
+        {
+            DataPointCollection points = this.conversationStats.Series[0].Points;
+            points.SuspendUpdates();
+            // Conversations of 1 to 49 e-mails start at offset 408, plotted at x = length
+            for (int length = 1; length <= 49; length++)
+            {
+                int count = this.GetStatsValue(408 + (length - 1) * 4);
+                if (count > 0)
+                    points.Add(new DataPoint(length, count));
+            }
+            points.ResumeUpdates();
+            int conversations = this.GetStatsValue(604);
+            this.conversationStats.Titles["average"].Text = string.Format("Average conversation length: {0:N2}", conversations > 0 ? (double)this.GetStatsValue(608) / conversations : 0.0);
+        }
+
+        private void conversationStats_MouseClick(object sender, MouseEventArgs e)
+        {
+            int num = (int)this.conversationStats.ChartAreas[0].CursorX.Position;
+            // Only a length that conversations have raises a filter
+            if (this.conversationStats.Series[0].Points.Any(point => (int)point.XValue == num))
+            {
+                Debug.WriteLine("Clicked on conversation stats with cursor position {0}", new object[] { num });
+                this.raise_FilterChanged(this, new MetricsFilterChangedEventArgs(new ConversationLengthFilter(num)));
+            }
+        }
+
+        private void ConversationStatsExcelExport(_Worksheet sheet, BackgroundWorker worker, ChartInfo ci)
+        {
+            sheet.Name = "Conversation Stats";
+            Range cells = sheet.Cells;
+            cells[1, 1].Value = "Conversation length";
+            cells[1, 2].Value = "Conversations";
+            int row = 2;
+            for (int length = 1; length <= 49; length++)
+            {
+                if (this.GetStatsValue(408 + (length - 1) * 4) > 0)
+                {
+                    cells[row, 1].Value = length;
+                    cells[row, 2].Value = this.GetStatsValue(408 + (length - 1) * 4);
+                    row++;
+                }
+            }
+            if (row > 2)
+                Utils.CreateExcelChart(sheet, XlChartType.xlColumnClustered, "Conversation Stats", sheet.Range(string.Format("A2:B{0}", row - 1)), "Conversations", null, "Number of conversations", "Conversation length");
+            this.ReportExcelExportProgress(worker);
+        }
+
+        /// <summary>
+        /// The increment in minutes for a value in the unit (0 = minutes, 1 = hours, 2 = days).
+        /// </summary>
+        private static int GetIncrementMinutes(int value, int timeUnit)
+        {
+            return value * (timeUnit == 2 ? 1440 : (timeUnit == 1 ? 60 : 1));
+        }
+
+        /// <summary>
+        /// Ten labels, one an increment; the last one takes the rest.
+        /// </summary>
+        private static void SetIncrementLabels(CustomLabelsCollection labels, int value, int timeUnit)
+        {
+            string[] units = { "minute", "hour", "day" };
+            labels.Clear();
+            for (int i = 0; i < 10; i++)
+            {
+                CustomLabel label = new CustomLabel();
+                label.FromPosition = i + 0.5;
+                label.ToPosition = i + 1.4;
+                label.Text = i == 9 ? GetTimeUnitChartXLabel(value * 9, timeUnit, units[timeUnit], units[timeUnit] + "s", true) + "+"
+                    : GetTimeUnitChartXLabel(value * (i + 1), timeUnit, units[timeUnit], units[timeUnit] + "s", true);
+                labels.Add(label);
+            }
+        }
+
+        /// <summary>
+        /// The percentage of conversations whose first reply (of the list at offset) falls in each
+        /// of ten increments; of all conversations or of the replied ones.
+        /// </summary>
+        private unsafe double[] GetReplyStatsPercentages(int offset, int increment, int totalsType)
+        {
+            double[] buckets = new double[10];
+            int* minutes = (int*)this.GetTopItemsBegin(offset);
+            int count = this.GetListCount(offset);
+            for (int i = 0; i < count; i++)
+                buckets[Math.Min(Math.Max(minutes[i], 0) / increment, 9)]++;
+            double total = totalsType == 0 ? this.GetStatsValue(604) : count;
+            return buckets.Select(b => total > 0 ? b * 100.0 / total : 0.0).ToArray();
+        }
+
+        private void UpdateReplyStats()
+        {
+            int value;
+            if (!int.TryParse(this.txtReplyStatsIncrement.Text, out value) || value <= 0)
+                value = 15;
+            int timeUnit = this.cbReplyStatsTimeUnit.SelectedIndex;
+            int increment = GetIncrementMinutes(value, timeUnit);
+            SetIncrementLabels(this.replyStats.ChartAreas[0].AxisX.CustomLabels, value, timeUnit);
+            int totalsType = this.cbReplyStatsTotalsType.SelectedIndex;
+            // Received replies (when people respond to you) are at offset 660, sent ones at 648
+            foreach (var series in new[] { Tuple.Create("Received", 660), Tuple.Create("Sent", 648) })
+            {
+                DataPointCollection points = this.replyStats.Series[series.Item1].Points;
+                points.SuspendUpdates();
+                points.Clear();
+                double[] percentages = this.GetReplyStatsPercentages(series.Item2, increment, totalsType);
+                for (int i = 0; i < 10; i++)
+                    points.Add(new DataPoint(i + 1, percentages[i]));
+                points.ResumeUpdates();
+            }
+        }
+
+        /// <summary>
+        /// The percentages of the chart or, without processing, the minutes before each first reply.
+        /// </summary>
+        private unsafe void ReplyStatsExcelExport(_Worksheet sheet, BackgroundWorker worker, ChartInfo ci)
+        {
+            ChartReplyStats chartReplyStats = (ChartReplyStats)ci;
+            sheet.Name = "Reply Stats";
+            Range cells = sheet.Cells;
+            if (chartReplyStats.m_excelProcessedReplyStats)
+            {
+                cells[1, 2].Value = "When people respond to you";
+                cells[1, 3].Value = "When you respond";
+                int increment = GetIncrementMinutes(int.Parse(chartReplyStats.m_replyStatsIncrement), chartReplyStats.m_replyStatsTimeUnit);
+                double[] received = this.GetReplyStatsPercentages(660, increment, chartReplyStats.m_replyStatsTotalsType);
+                double[] sent = this.GetReplyStatsPercentages(648, increment, chartReplyStats.m_replyStatsTotalsType);
+                for (int i = 0; i < 10; i++)
+                {
+                    cells[i + 2, 1].Value = chartReplyStats.m_labels[i].Text;
+                    cells[i + 2, 2].NumberFormat = "0.00";
+                    cells[i + 2, 2].Value = received[i];
+                    cells[i + 2, 3].NumberFormat = "0.00";
+                    cells[i + 2, 3].Value = sent[i];
+                }
+                Utils.CreateExcelChart(sheet, XlChartType.xlColumnClustered, "Reply Stats", sheet.Range("A2:C11"), "When people respond to you", "When you respond", "% of conversations", null);
+            }
+            else
+            {
+                cells[1, 1].Value = "Minutes before the first reply received";
+                cells[1, 2].Value = "Minutes before the first reply sent";
+                int column = 1;
+                foreach (int offset in new[] { 660, 648 })
+                {
+                    int* minutes = (int*)this.GetTopItemsBegin(offset);
+                    for (int i = 0; i < this.GetListCount(offset); i++)
+                        cells[i + 2, column].Value = minutes[i];
+                    column++;
+                }
+            }
+            this.ReportExcelExportProgress(worker);
+        }
+
+        private void wordStats_MouseClick(object sender, MouseEventArgs e)
+        {
+            int num = (int)this.wordStats.ChartAreas[0].CursorX.Position;
+            // Points are plotted at 1..8, one a word-count bucket as its label names it
+            if (num >= 1 && num <= this.wordStats.Series[0].Points.Count)
+            {
+                Debug.WriteLine("Clicked on word stats with cursor position {0}", new object[] { num });
+                int min = num == 1 ? 0 : CMetricsStats.WordBuckets[num - 2] + 1;
+                string description = string.Format(" with {0}", this.wordStats.ChartAreas[0].AxisX.CustomLabels[num - 1].Text);
+                this.raise_FilterChanged(this, new MetricsFilterChangedEventArgs(new WordStatsFilter(min, CMetricsStats.WordBuckets[num - 1], description)));
+            }
+        }
+
+        private void WordStatsExcelExport(_Worksheet sheet, BackgroundWorker worker, ChartInfo ci)
+        {
+            sheet.Name = "Word Stats";
+            Range cells = sheet.Cells;
+            cells[1, 2].Value = "In emails received";
+            cells[1, 3].Value = "In emails sent";
+            CustomLabelsCollection labels = ci.m_chart.ChartAreas[0].AxisX.CustomLabels;
+            double totalReceived = this.GetStatsValue(392);
+            double totalSent = this.GetStatsValue(396);
+            for (int i = 0; i < 8; i++)
+            {
+                cells[i + 2, 1].Value = labels[i].Text;
+                cells[i + 2, 2].NumberFormat = "0.00";
+                cells[i + 2, 2].Value = totalReceived != 0.0 ? this.GetStatsValue(796 + i * 4) * 100.0 / totalReceived : 0.0;
+                cells[i + 2, 3].NumberFormat = "0.00";
+                cells[i + 2, 3].Value = totalSent != 0.0 ? this.GetStatsValue(760 + i * 4) * 100.0 / totalSent : 0.0;
+            }
+            Utils.CreateExcelChart(sheet, XlChartType.xlColumnClustered, "Word Stats", sheet.Range("A2:C9"), "In emails received", "In emails sent", "% of messages", null);
+            this.ReportExcelExportProgress(worker);
+        }
+
+        private void InitializeEmailsAge()
+        {
+            this.cbEmailsAgeTimeUnit.Items.Add("minutes");
+            this.cbEmailsAgeTimeUnit.Items.Add("hours");
+            this.cbEmailsAgeTimeUnit.Items.Add("days");
+            int timeUnit = (int)Utils.GetInterfaceSetting("EmailsAgeTimeUnit", 2);
+            if (timeUnit < 0 || timeUnit >= this.cbEmailsAgeTimeUnit.Items.Count)
+            {
+                timeUnit = 2;
+            }
+            int num;
+            if (!int.TryParse(this.txtEmailsAgeIncrement.Text = (string)Utils.GetInterfaceSetting("EmailsAgeIncrement", "1"), out num) || num <= 0)
+            {
+                this.txtEmailsAgeIncrement.Text = timeUnit == 0 ? "15" : "1";
+            }
+            // Setting the unit draws the chart
+            this.cbEmailsAgeTimeUnit.SelectedIndex = timeUnit;
+        }
+
+        private unsafe void UpdateEmailsAge()
+        {
+            int value;
+            if (!int.TryParse(this.txtEmailsAgeIncrement.Text, out value) || value <= 0)
+                value = 15;
+            int timeUnit = this.cbEmailsAgeTimeUnit.SelectedIndex;
+            SetIncrementLabels(this.emailsAge.ChartAreas[0].AxisX.CustomLabels, value, timeUnit);
+            this.emailsAge.Titles["refDate"].Text = string.Format("Emails age at {0}", DateTime.Now);
+            DataPointCollection points = this.emailsAge.Series[0].Points;
+            points.SuspendUpdates();
+            points.Clear();
+            // Ages are read from the e-mails, so without a database the chart stays empty
+            if (this.m_emailsDataSource != null)
+            {
+                double[] percentages = this.GetEmailsAgePercentages(GetIncrementMinutes(value, timeUnit));
+                for (int i = 0; i < 10; i++)
+                    points.Add(new DataPoint(i + 1, percentages[i]));
+            }
+            points.ResumeUpdates();
+        }
+
+        private unsafe double[] GetEmailsAgePercentages(int increment)
+        {
+            int* emailsAge = stackalloc int[10];
+            int totalEmails;
+            this.m_emailsDataSource.GetEmailsAgeData(increment, emailsAge, &totalEmails, false, 0, DateTime.Now);
+            double[] percentages = new double[10];
+            for (int i = 0; i < 10; i++)
+                percentages[i] = totalEmails > 0 ? emailsAge[i] * 100.0 / totalEmails : 0.0;
+            return percentages;
+        }
+
+        private void EmailsAgeExcelExport(_Worksheet sheet, BackgroundWorker worker, ChartInfo ci)
+        {
+            ChartEmailsAge chartEmailsAge = (ChartEmailsAge)ci;
+            sheet.Name = "Emails Age";
+            Range cells = sheet.Cells;
+            cells[1, 2].Value = "% emails";
+            if (this.m_emailsDataSource != null)
+            {
+                double[] percentages = this.GetEmailsAgePercentages(GetIncrementMinutes(int.Parse(chartEmailsAge.m_emailsAgeIncrement), chartEmailsAge.m_emailsAgeTimeUnit));
+                for (int i = 0; i < 10; i++)
+                {
+                    cells[i + 2, 1].Value = chartEmailsAge.m_labels[i].Text;
+                    cells[i + 2, 2].NumberFormat = "0.00";
+                    cells[i + 2, 2].Value = percentages[i];
+                }
+                Utils.CreateExcelChart(sheet, XlChartType.xlColumnClustered, "Emails Age", sheet.Range("A2:B11"), "% emails", null, "% emails", "Age");
+            }
+            this.ReportExcelExportProgress(worker);
         }
     }
 }
