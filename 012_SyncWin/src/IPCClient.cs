@@ -43,7 +43,7 @@ namespace Sync.Win
             ClientReciverName = Guid.NewGuid().ToString();
 
             // m_server takes the service's lifecycle calls (on_service_create /
-            // on_service_destroy); its name is the one passed to the child process.
+            // on_service_destory); its name is the one passed to the child process.
             m_server = new LocalServer();
             m_server.Register(OnService);
             m_server.AsyncListen(ClientName);
@@ -75,7 +75,7 @@ namespace Sync.Win
                 {
                     host = svr.Host,
                     port = (int)svr.Port,
-                    protocal = svr.Protocal,
+                    protocol = svr.Protocal,
                     headers = new
                     {
 
@@ -83,7 +83,7 @@ namespace Sync.Win
                 },
                 user = new
                 {
-                    username = user,
+                    name = user,
                     password = pwd,
                 },
             });
@@ -193,7 +193,7 @@ namespace Sync.Win
                         }
                         return true;
 
-                    case "on_service_destroy": {
+                    case "on_service_destory": {
                             UninitSync();
                             rsp.Resopnse("OK", "");
                         }

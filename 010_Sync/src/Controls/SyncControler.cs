@@ -76,12 +76,21 @@ namespace Sync.Controls
             IsInited = true;
         }
 
+        /// <summary>
+        /// A real-time schedule watches its folder while it runs.
+        /// </summary>
         public void Start()
         {
+            if (Ctx.IsMonitable)
+            {
+                Monitor = Monitor ?? new FileMonitor(this);
+                Monitor.Start(Path);
+            }
         }
 
         public void Stop()
         {
+            if (Monitor != null) Monitor.Stop();
         }
 
         /// <summary>

@@ -103,13 +103,13 @@ namespace Sync.Cores
 
         public void Paused()
         {
-            if (IsPaused)
+            if (!IsPaused)
                 PostMessage(new Message("ss.Paused"));
         }
 
         public void Resumed()
         {
-            if (!IsPaused)
+            if (IsPaused)
                 PostMessage(new Message("ss.Resumed"));
         }
 

@@ -38,22 +38,22 @@ namespace Sync.Cores
 
         }
 
-        public Boolean Abort(String syncPath, XResult stat, JNode data = null)
+        public Boolean Abort(String syncPath, XResult stat, JNode data = default(JNode))
         {
             return Notify(EventType.Abort, syncPath, stat, data);
         }
 
-        public Boolean Alert(String syncPath, XResult stat, JNode data = null)
+        public Boolean Alert(String syncPath, XResult stat, JNode data = default(JNode))
         {
             return Notify(EventType.Alert, syncPath, stat, data);
         }
 
-        public Boolean Notify(String syncPath, XResult stat, JNode data = null)
+        public Boolean Notify(String syncPath, XResult stat, JNode data = default(JNode))
         {
             return Notify(EventType.Notify, syncPath, stat, data);
         }
 
-        public Boolean Notify(EventType et, String syncPath, XResult stat, JNode data = null)
+        public Boolean Notify(EventType et, String syncPath, XResult stat, JNode data = default(JNode))
         {
             var uri = Ctx.SyncPathToUri(syncPath);
             var evt = new SyncEvent {
@@ -79,7 +79,7 @@ namespace Sync.Cores
                 return true;
             }
 
-            if (evt.Type == EventType.Notify) {
+            if (evt.Type == EventType.Notify || evt.Type == EventType.Pull || evt.Type == EventType.Push) {
                 this.Notify(evt);
                 return true;
             }

@@ -249,12 +249,14 @@ namespace Sync.Cores
             Meta.UpdateSchedule(Id, x => {
                 x.SST = sst.ToString();
                 x.SSV = ssv;
-                // Resetting SSM to 0 lets a daily schedule run again today under the new setting.
+                // Resetting SSM and NextTime to 0 lets the schedule run again at once under the new
+                // setting.
                 x.SSM = 0;
 
                 this.SST = sst;
                 this.SSV = ssv;
                 this.SSM = 0;
+                this.NextTime = 0;
                 return true;
             });
 
@@ -620,9 +622,8 @@ namespace Sync.Cores
                     if (SSM != XTime.UtcToday) {
                         return SSV + XTime.UtcToday;
                     } 
-                    // Already ran today: a small constant in the past, so the next delay
-                    // calculation takes the SSM branch again.
-                    return IDLE_MAX;
+                    // Already ran today: the same time tomorrow.
+                    return SSV + XTime.UtcToday + 86400000;
             }
             
             //realtime or intime

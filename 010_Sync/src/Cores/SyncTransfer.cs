@@ -97,9 +97,7 @@ namespace Sync.Cores
             if (dt == null) {
                 this.StartDownload(id, it);
             }
-
-            // This runs even when a new download was just started, with dt still null.
-            if (!Ddm.IsPosted(it.ExtId))
+            else if (!Ddm.IsPosted(it.ExtId))
                 Ddm.Post(dt);
         }
 

@@ -8,7 +8,6 @@ using Sync.Database;
 using Sync.Engines.Impls;
 using Sync.Models;
 using Sync.Transport;
-using Sync.Engines.Errors;
 
 using Sync.Common;
 using Sync.Transport.UFA;

@@ -1,4 +1,4 @@
-using Sync.Xnap;
+using Sync.Common;
 using Sync.Engines;
 using Sync.Database;
 using Sync.Models;

@@ -3,8 +3,6 @@ using Sync.Engines;
 using Sync.Models;
 using Sync.Database;
 using Sync.Common;
-using Sync.Xnap;
-using Sync.Engines.Errors;
 
 using Nano.Json;
 

@@ -290,7 +290,7 @@ namespace Sync.Engines
         /// </summary>
         string ParsePath(XResult ret, string root)
         {
-            SyncErrorData md = ret.TryGet("__sync__") as SyncErrorData;
+            SyncErrorData md = ret.TryGet("__sync__", null) as SyncErrorData;
             if (md != null)
             {
                 return md.Path;

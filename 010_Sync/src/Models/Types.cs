@@ -7,6 +7,8 @@ namespace Sync.Models
     {
         Mark,
         Notify,
+        Pull,
+        Push,
         Warn,
         Alert,
         Abort,

@@ -5,7 +5,6 @@ using Nano.Extensive;
 using Nano.Http;
 using Sync.Common;
 using Sync.Threadings;
-using Sync.Events;
 using Sync.Database;
 using Sync.Engines;
 using Nano.Json;

@@ -7,7 +7,6 @@ using Nano.Http;
 using Sync.Common;
 using Nano.Json;
 using Sync.Database;
-using Sync.Events;
 using Sync.Threadings;
 using Sync.Cores;
 using Sync.Engines;

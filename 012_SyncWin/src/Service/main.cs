@@ -700,7 +700,7 @@ namespace Sync.Win.Service
             l.Set("LERR_DATA_FSID_NOT_MATCHED", "同步ID不匹配");
             l.Set("LERR_DATA_USER_ID_NOT_MATCHED", "是不同用户创建的同步");
             l.Set("LERR_DATA_URI_NOT_MATCHED", "云端文件不一致");
-            l.Set("LERR_DATA_URI_NOT_MATCHED", "同步配置文件丢失");
+            l.Set("LERR_DATA_META_NOT_FOUND", "同步配置文件丢失");
 
             l.Set("LERR_LTR_INVALIED_DIRECTORY", "同步中间数据异常：不存在的文件路径。");
             l.Set("LERR_CACHE_FILE_NOT_FOUND", "缓存文件未找到");

@@ -29,9 +29,6 @@ namespace Sync.Controls.Impls
             Handler = handler;
         }
 
-        /// <summary>
-        /// The data argument is accepted but not copied into the event.
-        /// </summary>
         public SyncEvent Create(EventType t, string id, string path, XUri uri, XResult stat, JNode data)
         {
             path = Ctrl.GetFullPath(path);
@@ -44,6 +41,7 @@ namespace Sync.Controls.Impls
 
                 Uri = uri,
                 Stat = stat,
+                Data = data,
             };
 
             return e;

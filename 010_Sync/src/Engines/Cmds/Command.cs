@@ -1,5 +1,4 @@
 using Nano.Ext.Commands;
-using Sync.Engines.Errors;
 using Sync.Common;
 
 namespace Sync.Engines.Cmds

@@ -425,12 +425,12 @@ namespace Sync.Engines.Impls
             return true;
         }
 
-        internal OpInfo Create(String path, OpType type, XResult stat, XUri uri, long lv = 0, long rv = 0, String stor = "")
+        internal OpInfo Create(String path, OpType type, XResult stat, XUri uri, long lv = 0, long rv = 0, String stor = "", long size = 0L)
         {
             // Removing first keeps the one-entry-per-path rule; passing true also withdraws the
             // old entry from the context before the new one replaces it.
             Remove(path, true);
-            return InternalCreate(Ctx.ST, type, path, stat, uri, lv, rv, 0L, stor);
+            return InternalCreate(Ctx.ST, type, path, stat, uri, lv, rv, size, stor);
         }
 
         public OpInfo CreateUpload(String path, LFileInfo lfi, NodeInfo lni)
@@ -446,7 +446,7 @@ namespace Sync.Engines.Impls
         {
             // A missing local file gives a local version of 0.
             long lv = lfi == null ? 0 : lfi.Version;
-            return Create(path, OpType.Download, XResult.OK, rfi.Uri, lv, rfi.Version, rfi.Stor);
+            return Create(path, OpType.Download, XResult.OK, rfi.Uri, lv, rfi.Version, rfi.Stor, rfi.Size);
         }
 
         public IEnumerable<OpInfo> ListAll()

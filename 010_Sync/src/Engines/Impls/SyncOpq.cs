@@ -29,8 +29,7 @@ namespace Sync.Engines.Impls
 
         protected override OpInfo InternalCreate(SyncType st, OpType ot, string path, XResult stat, XUri uri, long lv = 0, long rv = 0, long size = 0, string stor = "")
         {
-            // The fourth numeric argument is always 0. The size parameter is not passed on.
-            var item = Set.AddItem(st.ToString(), ot.ToString(), path, stat, uri, lv, rv, 0, stor);
+            var item = Set.AddItem(st.ToString(), ot.ToString(), path, stat, uri, lv, rv, size, stor);
 
             return item != null ? OpMetaDb.ToItem(item, Set) : null;
         }

@@ -60,7 +60,7 @@ namespace Sync.Engines.Impls
                 rfi = RFileInfo.From(uri, infoRsp.Item);
 
                 // The change is only logged as a record once both remote calls have succeeded.
-                Ctx.CreateRecord(uri, OpType.UpRDirectoryCreated);
+                Ctx.CreateRecord(uri, OpType.UpRDirectoryCreated, XResult.OK);
 
                 Log.d("[Rfs.CreateDirectory] {0}", uri);
 
@@ -86,7 +86,7 @@ namespace Sync.Engines.Impls
 
                 G.Verify(rmRsp.Stat, rmRsp.Message);
 
-                Ctx.CreateRecord(uri, OpType.UpRDirectoryDeleted);
+                Ctx.CreateRecord(uri, OpType.UpRDirectoryDeleted, XResult.OK);
 
                 Log.d("[Rfs.RemoveDirectory] {0}", uri);
 
@@ -110,7 +110,7 @@ namespace Sync.Engines.Impls
 
                 G.Verify(rmRsp.Stat, rmRsp.Message);
 
-                Ctx.CreateRecord(uri, OpType.UpRFileDeleted);
+                Ctx.CreateRecord(uri, OpType.UpRFileDeleted, XResult.OK);
 
                 Log.d("[Rfs.RemoveFile] {0}", uri);
 
@@ -130,7 +130,7 @@ namespace Sync.Engines.Impls
         {
             try
             {
-                var rename = Api.RenameByPath(src, dst);
+                var rename = Api.RenameByPath(src, dst, false);
 
                 G.Verify(rename.Stat, rename.Message);
 
@@ -138,7 +138,7 @@ namespace Sync.Engines.Impls
                 // rename has already happened but the call still reports an error.
                 rfi = GetInfo(dst);
 
-                Ctx.CreateRecord(src, OpType.UpRFileMoveTo, dst: dst);
+                Ctx.CreateRecord(src, OpType.UpRFileMoveTo, XResult.OK, dstUri: dst);
 
                 Log.d("[Rfs.MoveFileTo] {0} => {1}", src, dst);
 

@@ -10,7 +10,7 @@ using Sync.Models;
 
 namespace Sync.Engines.Proc
 {
-    using Sync.Engines.Scan.DownCursor;
+    using static Sync.Engines.Scan.DownCursor;
 
     /// <summary>
     /// 通用的下载更新器

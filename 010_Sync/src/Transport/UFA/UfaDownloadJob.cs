@@ -1,5 +1,5 @@
 using Nano.Xapi.Netdisk;
-using Nano.Xapi.Netdisk.Api.XUfa;
+using static Nano.Xapi.Netdisk.Api.XUfa;
 using Nano.Xapi.Netdisk.Protocal;
 using Sync.Common;
 using Sync.Cores;

@@ -1,0 +1,161 @@
+// Stand-in for the desktop client's side for the Office add-ins: requests come as JSON on its named pipe; an upload copies the files into the cloud disk's folder, a share is a link to files in it; each reply goes to the request's own pipe.
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.IO.Pipes;
+using System.Linq;
+using Microsoft.Win32;
+using Newtonsoft.Json.Linq;
+
+namespace DesktopClient
+{
+    public class AddinSide
+    {
+        public const string PipeName = "calvinor-client-main-pipe";
+
+        /// <summary>
+        /// The cloud disk's folder: the first argument, else $CALVINOR_DISK, else calvinor-disk in the temp folder.
+        /// </summary>
+        readonly string Folder;
+        readonly bool LoggedIn;
+        readonly bool install;
+
+        readonly Dictionary<string, JArray> uploads = new Dictionary<string, JArray>();
+        readonly Dictionary<string, JObject> shares = new Dictionary<string, JObject>();
+        long gid;
+
+        /// <summary>
+        /// As the client's setup does: its folder becomes InstallPath under HKLM\SOFTWARE\[Wow6432Node\]Calvinor, where the add-ins look for it.
+        /// </summary>
+        void Install()
+        {
+            string key = Environment.Is64BitOperatingSystem ? @"SOFTWARE\Wow6432Node\Calvinor" : @"SOFTWARE\Calvinor";
+            using (RegistryKey setup = Registry.LocalMachine.CreateSubKey(key))
+                setup.SetValue("InstallPath", AppDomain.CurrentDomain.BaseDirectory);
+            Console.WriteLine(@"HKLM\" + key + " InstallPath=" + AppDomain.CurrentDomain.BaseDirectory);
+        }
+
+        public AddinSide(string[] args)
+        {
+            Folder = args.FirstOrDefault(a => !a.StartsWith("--")) ?? Environment.GetEnvironmentVariable("CALVINOR_DISK") ?? Path.Combine(Path.GetTempPath(), "calvinor-disk");
+            LoggedIn = !args.Contains("--not-logged-in");
+            install = args.Contains("--install");
+        }
+
+        /// <summary>
+        /// Serves one request after another until the process ends; with --install, only installs.
+        /// </summary>
+        public void Run()
+        {
+            if (install)
+            {
+                Install();
+                return;
+            }
+            Console.WriteLine("add-in side on pipe " + PipeName + ", disk " + Folder);
+            while (true)
+            {
+                JObject request;
+                using (NamedPipeServerStream server = new NamedPipeServerStream(PipeName, PipeDirection.In, 1))
+                {
+                    server.WaitForConnection();
+                    request = JObject.Parse(new StreamReader(server).ReadToEnd());
+                }
+                JObject reply = new JObject { { "from", PipeName }, { "id", request["id"] }, { "action", request["action"] } };
+                try
+                {
+                    reply["stat"] = Handle((string)request["action"], request["data"] as JObject ?? new JObject(), reply);
+                }
+                catch (Exception e)
+                {
+                    reply["stat"] = "ERR_SERVER_EXCEPTION";
+                    Console.WriteLine(e.Message);
+                }
+                Console.WriteLine(request.ToString(Newtonsoft.Json.Formatting.None) + " -> " + reply.ToString(Newtonsoft.Json.Formatting.None));
+                try
+                {
+                    // The add-in opens its pipe only once its request is sent, so the reply waits for it.
+                    using (NamedPipeClientStream client = new NamedPipeClientStream(".", (string)request["from"], PipeDirection.Out))
+                    {
+                        client.Connect(5000);
+                        using (StreamWriter writer = new StreamWriter(client))
+                            writer.WriteLine(reply.ToString(Newtonsoft.Json.Formatting.None));
+                    }
+                }
+                catch (Exception e)
+                {
+                    Console.WriteLine("no reply to " + request["from"] + ": " + e.Message);
+                }
+            }
+        }
+
+        string Handle(string action, JObject data, JObject reply)
+        {
+            if (action == "ping")
+            {
+                reply["data"] = new JObject { { "randstr", Guid.NewGuid().ToString("N") } };
+                return "OK";
+            }
+            if (action == "show_main_win")
+                return "OK";
+            if (!LoggedIn)
+                return "ERR_CLIENT_NOT_LOGINED";
+            switch (action)
+            {
+                case "create_upload":
+                case "create_upload_and_share":
+                    string uploadId = Guid.NewGuid().ToString("N");
+                    uploads[uploadId] = new JArray(data["src_paths"].Select(path => Upload((string)path, ++gid)));
+                    reply["data"] = new JObject { { "upload_id", uploadId } };
+                    return "OK";
+                case "query_upload":
+                    if (!uploads.ContainsKey((string)data["upload_id"]))
+                        return "ERR_UPLOAD_ID_NOT_FOUND";
+                    reply["data"] = new JObject { { "uploads", uploads[(string)data["upload_id"]] } };
+                    return "OK";
+                case "create_share":
+                case "create_upload_share":
+                    string shareId = Guid.NewGuid().ToString("N");
+                    string[] paths = data["server_paths"].Select(p => Path.Combine(Folder, ((string)p).TrimStart('/'))).ToArray();
+                    // A share made from an upload is open; one made on its own gets a password.
+                    shares[shareId] = !paths.Any() || !paths.All(File.Exists) ? null : new JObject
+                    {
+                        { "url", new Uri(paths.Length == 1 ? paths[0] : Folder).AbsoluteUri },
+                        { "passwd", action == "create_share" ? new Random().Next(1000, 10000).ToString() : "" },
+                        { "expire_time", DateTime.Now.AddDays(7).ToString("yyyy-MM-dd HH:mm:ss") }
+                    };
+                    reply["data"] = new JObject { { "share_query_id", shareId } };
+                    return "OK";
+                case "query_share":
+                    if (!shares.ContainsKey((string)data["share_query_id"]))
+                        return "ERR_SHARE_ID_NOT_FOUND";
+                    if (shares[(string)data["share_query_id"]] == null)
+                        return "ERR_SHARE_FAILED";
+                    reply["data"] = shares[(string)data["share_query_id"]];
+                    return "OK";
+            }
+            return "ERR_NOT_SUPPORTED";
+        }
+
+        /// <summary>
+        /// Copies the file to the top of the disk: status 5 (done) with its server path, or 4 (error).
+        /// </summary>
+        JObject Upload(string path, long gid)
+        {
+            JObject file = new JObject { { "path", path }, { "gid", gid } };
+            try
+            {
+                Directory.CreateDirectory(Folder);
+                File.Copy(path, Path.Combine(Folder, Path.GetFileName(path)), true);
+                file["status"] = 5;
+                file["serverpath"] = "/" + Path.GetFileName(path);
+            }
+            catch (Exception e)
+            {
+                file["status"] = 4;
+                Console.WriteLine(e.Message);
+            }
+            return file;
+        }
+    }
+}
