@@ -42,7 +42,9 @@ namespace Nano.Xapi
                 {
                     var rsp = op(disk);
                     Directory.CreateDirectory(root);
-                    File.WriteAllText(file, JsonConvert.SerializeObject(disk));
+                    // written beside and renamed over, so another process never reads it half-written
+                    File.WriteAllText(file + ".new", JsonConvert.SerializeObject(disk));
+                    if (File.Exists(file)) File.Replace(file + ".new", file, null); else File.Move(file + ".new", file);
                     return rsp;
                 }
                 catch (Failure e)
@@ -79,7 +81,10 @@ namespace Nano.Xapi
         {
             List<Item> items;
             if (!Spaces.TryGetValue(id, out items))
+            {
                 Spaces[id] = items = new List<Item> { new Item { Fid = NextId++, Name = "", Path = "/", Attr = 0x10, Rights = -1, CTime = Now, MTime = Now, ATime = Now } };
+                Touch(id, items[0]);
+            }
             return items;
         }
 

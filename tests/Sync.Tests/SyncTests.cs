@@ -149,6 +149,15 @@ namespace Sync.Tests
         }
 
         [Fact]
+        public void UpPairOnSpaceRootPutsItsFile()
+        {
+            var m = Start();
+            File.WriteAllText(Directory.CreateDirectory(Path.Combine(Root, "root")).FullName + "/a.txt", "a");
+            Add(m, "root", "gid:1/", SyncType.Up);
+            Until(() => CalviNor.Agent.fs.InfoByPath(1, "/a.txt").Item != null);
+        }
+
+        [Fact]
         public void InitReloadsPairsAndAddRejectsOverlap()
         {
             var m = Start();
