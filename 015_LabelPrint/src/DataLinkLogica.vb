@@ -196,11 +196,11 @@ Public Class DataLinkLogica
                         End If
                         Dim parsedMonth As String = parseNumMonths(month)
                         If String.IsNullOrEmpty(parsedMonth) Then
-                            strg = oldPath.Replace(pic, "Index.gif")
+                            strg = "Index"
                         Else : strg = parsedMonth
                         End If
                     Catch ex As Exception
-                        strg = oldPath.Replace(pic, "Index.gif")
+                        strg = "Index"
                         Logger.log(ex.StackTrace(), "ERROR")
                     End Try
                 Else

@@ -146,7 +146,7 @@ Public Class DataSetGenerator
 
             'look for header
             myDS.Tables.Add("TestTable")
-            For x = 1 To nrColumns
+            For x As Integer = 1 To nrColumns
                 ' DataColumnCollection.Add throws DuplicateNameException for a repeated header,
                 ' which the handler below reports.
                 myDS.Tables(0).Columns.Add(getValueString(oSheet.Cells(1, x).Value))

@@ -202,7 +202,7 @@ Public Class LabelGenerator
         End If
 
         '3We link the data
-        dtsData = dtsDAta
+        Me.dtsData = dtsDAta
         Dim dataLinks As XmlElement = CType(ds.GetElementsByTagName("DataLink")(0), XmlElement)
         For Each linkNode As XmlElement In dataLinks.ChildNodes
 
@@ -676,7 +676,7 @@ Public Class LabelGenerator
     ''' <summary>
     '''     Only lets through the types a serialized font is made of
     ''' </summary>
-    Private Class FontOnlyBinder
+    Friend Class FontOnlyBinder
         Inherits System.Runtime.Serialization.SerializationBinder
 
         ''' <summary>

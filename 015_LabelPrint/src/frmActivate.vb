@@ -73,10 +73,14 @@ Public Class frmActivate
             Dim doc As XmlDocument = New XmlDocument
             Dim validator As New LicenseValidator
 
-            doc.Load(licensePath)
-
-            ' A result of Nothing means the file is rejected as an invalid licence.
-            doc = validator.getLicense(doc)
+            ' A result of Nothing, also for a file that can't be read or decrypted, means the file
+            ' is rejected as an invalid licence.
+            Try
+                doc.Load(licensePath)
+                doc = validator.getLicense(doc)
+            Catch ex As Exception
+                doc = Nothing
+            End Try
 
             If Not IsNothing(doc) Then
                 Dim settingsDoc As XmlDocument = New XmlDocument

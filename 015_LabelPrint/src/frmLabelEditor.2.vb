@@ -252,7 +252,7 @@ Partial Public Class frmLabelEditor
 
 #Region "Move"
 
-    Private Sub MoveDirection(sender As Object, e As EventArgs) Handles btnToTop.Click, btnToVerticalCenter.Click, btnToBottom.Click, btnAlignLeft.Click, btnAlignHorizontalCenter.Click, btnAlignRight.Click
+    Private Sub MoveDirection(sender As Object, e As EventArgs) Handles btnToTop.Click, btnToVerticalCenter.Click, btnToBottom.Click, btnAlignLeft.Click, btnAlignHorizontalCenter.Click, btnAlignRight.Click, btnLeftLabel.Click, btnRightLabel.Click, btnTopLabel.Click, btnBotomLabel.Click
 
         Select Case sender.Name()
             Case ("btnToTop")

@@ -35,9 +35,14 @@ Public Class frmLicense
         Dim lblLic As New XML.XmlDocument
         Dim Validator As New LicenseValidator
 
-        lblLic.Load(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\ALP\license\license.alpl")
-        ' The result replaces the loaded document; Nothing leads to the msgPiracy text below.
-        lblLic = Validator.getLicense(lblLic)
+        ' The result replaces the loaded document; Nothing, also for a missing or unreadable file,
+        ' leads to the msgPiracy text below.
+        Try
+            lblLic.Load(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\ALP\license\license.alpl")
+            lblLic = Validator.getLicense(lblLic)
+        Catch ex As Exception
+            lblLic = Nothing
+        End Try
 
 
         If Not IsNothing(lblLic) Then 'check if license XML exists

@@ -310,9 +310,8 @@ Public Class frmMain
 
     Private Sub setImage()
         Dim newImage As Image
-        ' Image.FromFile keeps the file open while the image is in use. It throws if the file is
-        ' missing.
-        newImage = Image.FromFile(Application.StartupPath + "\Resources\lorrorenStart.jpg")
+        ' The stream stays open while the image is in use. It throws if the file is missing.
+        newImage = Image.FromStream(IO.File.OpenRead(Application.StartupPath + "\Resources\lorrorenStart.jpg"))
         For Each ctl As Control In Me.Controls
             ' IsMdiContainer creates this MdiClient. It is the area that hosts the editor and the
             ' other child windows.

@@ -57,17 +57,17 @@ Public Class frmWizardSt3
         xmlDoc.Load(labelPath)
 
         ' Only the first DataLink element is read. Every child of it needs a Value element with a
-        ' Type attribute, and LabelLink values also need a TextValue, or the loop throws.
+        ' Type attribute. A LabelLink keeps its text in TextValue, a String link is the text.
         Dim dataElement As XmlElement = xmlDoc.GetElementsByTagName("DataLink")(0)
 
         For Each subElement As XmlElement In dataElement.ChildNodes
             Dim valueElement As XmlElement = subElement.GetElementsByTagName("Value")(0)
             Dim colName As String = ""
 
-            If valueElement.Attributes.GetNamedItem("Type").Value.Equals("LabelLink") Then
+            If valueElement.Attributes.GetNamedItem("Type").Value.Equals("LabelLink") Or valueElement.Attributes.GetNamedItem("Type").Value.Equals("String") Then
                 Dim counter As Integer = 0
                 Dim anyRegex As String = "({[^{}]*})"
-                Dim text As String = valueElement.GetElementsByTagName("TextValue")(0).InnerText
+                Dim text As String = If(valueElement("TextValue"), valueElement).InnerText
 
                 ' Each brace group with no nested braces becomes one column, so "{First} {Last}"
                 ' gives First and Last.

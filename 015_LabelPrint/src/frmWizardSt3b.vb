@@ -57,7 +57,7 @@ Public Class frmWizardSt3b
         Dim constr As String
         Select Case conNumb
             Case Constants.Connections.Excell
-                constr = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\ALLAREX\data\" & oNode.FirstChild.InnerText
+                constr = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\ALP\data\" & oNode.FirstChild.InnerText
             Case Else
                 constr = oNode.FirstChild.InnerText
         End Select
@@ -102,7 +102,7 @@ Public Class frmWizardSt3b
         'TRANSLATIONS
         Dim ht As Hashtable = util.ReadLanguagesWithNames("frmWizardSt3b")
 
-        Dim currentLanguage As String = util.getXmlElement(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\ALLAREX\settings\Settings.xml", "//settings/language").InnerText
+        Dim currentLanguage As String = util.getXmlElement(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\ALP\settings\Settings.xml", "//settings/language").InnerText
         Me.Text = ht.Item("title")
 
         lblTitle.Text = ht.Item("title")

@@ -1,0 +1,227 @@
+Imports ClosedXML.Excel
+
+''' <summary>
+''' The print wizard, the label generator, printer alignment and the master editor, opened
+''' directly as frmMain opens them once the licence check passes.
+''' </summary>
+Public Class WizardTests
+    Implements IDisposable
+
+    Private ReadOnly workbook As String = Documents & "/data/wizard-items.xlsx"
+    Private ReadOnly label As String = Documents & "\labels\WizardTest.lp"
+
+    ''' <summary>
+    ''' A label whose text shows the Code column of a sheet, made in the editor.
+    ''' </summary>
+    Public Sub New()
+        Using book As New XLWorkbook()
+            Dim sheet = book.AddWorksheet("Items")
+            sheet.Cell(1, 1).Value = "Code"
+            sheet.Cell(2, 1).Value = "A12"
+            sheet.Cell(3, 1).Value = "B34"
+            book.SaveAs(workbook)
+        End Using
+        Run(Sub()
+                Dim editor As New frmLabelEditor("903785446")
+                editor.MdiParent = Main
+                editor.Show()
+                editor.newLabel("Sheet Labels", "70x37")
+                Answering(DialogResult.OK, Sub() editor.btnImport.PerformClick(), Sub(f)
+                                                                                       CType(f, frmImportDialog).txtServer.Text = workbook
+                                                                                       CType(f, frmImportDialog).btnOk.PerformClick()
+                                                                                   End Sub)
+                Answering(DialogResult.OK, Sub() editor.btnText.PerformClick())
+                Handle(editor, "pnlLabel_MouseDown", New MouseEventArgs(MouseButtons.Left, 1, 38, 19, 0))
+                editor.btnSelectAll.PerformClick()
+                editor.tsmiQuickLinkSelector.DropDownItems.Cast(Of ToolStripItem)().Single(Function(i) i.Text = "Code").PerformClick()
+                editor.GetType().GetMethod("save", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(editor, {label})
+                editor.Dispose()
+            End Sub)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Run(AddressOf CloseChildren)
+        IO.File.Delete(label)
+        IO.File.Delete(workbook)
+    End Sub
+
+    ''' <summary>
+    ''' From step 1 to step 2 with the label chosen in the tree.
+    ''' </summary>
+    Private Function StepTwo() As frmWizardSt2
+        Dim wizard As New frmWizard
+        Run(Sub()
+                wizard.MdiParent = Main
+                wizard.Show()
+                wizard.tvManager.SelectedNode = wizard.tvManager.Nodes(0).Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "WizardTest.lp")
+                Handle(wizard, "Next_Click")
+            End Sub)
+        Return OpenChild(Of frmWizardSt2)()
+    End Function
+
+    <Fact>
+    Public Sub EnteredRowsBecomeAPreviewAndGoBackToExcel()
+        Dim st4 As frmWizardSt4 = Nothing
+        Run(Sub()
+                Dim st2 As frmWizardSt2 = StepTwo()
+                st2.rdbNewData.Checked = True
+                Handle(st2, "lblNext_Click")
+                Dim st3 As frmWizardSt3 = OpenChild(Of frmWizardSt3)()
+                Dim rows As DataTable = st3.dgvData.DataSource
+                Assert.Equal({"Code"}, rows.Columns.Cast(Of DataColumn)().Select(Function(c) c.ColumnName))
+                rows.Rows.Add("E90")
+                rows.Rows.Add("F12")
+                Handle(st3, "osNext_Click")
+                st4 = OpenChild(Of frmWizardSt4)()
+                Dim filled = st4.pnlPage.Controls.OfType(Of PictureBox)().Where(Function(p) p.Image IsNot Nothing).ToList()
+                Assert.Equal(2, filled.Count)
+                Assert.Equal(24, st4.pnlPage.Controls.Count)
+            End Sub)
+        Dim seen = Answering(DialogResult.OK, Sub() st4.btnSave.PerformClick())
+        Assert.Equal({"Data saved in Excel!"}, seen)
+        Using book As New XLWorkbook(workbook)
+            Assert.Equal({"A12", "B34", "E90", "F12"}, Enumerable.Range(2, 4).Select(Function(r) book.Worksheet("Items").Cell(r, 1).GetString()))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RowsPickedFromTheLinkedSheetBecomeAPreview()
+        Run(Sub()
+                Dim st2 As frmWizardSt2 = StepTwo()
+                st2.rdbSelectData.Checked = True
+                Handle(st2, "lblNext_Click")
+                Dim st3b As frmWizardSt3b = OpenChild(Of frmWizardSt3b)()
+                Assert.Equal(2, st3b.dgvDataToSelectFrom.Rows.Cast(Of DataGridViewRow)().Count(Function(r) Not r.IsNewRow))
+                st3b.dgvDataToSelectFrom.ClearSelection()
+                st3b.dgvDataToSelectFrom.Rows(1).Selected = True
+                st3b.btnAdd.PerformClick()
+                Handle(st3b, "osNext_Click")
+                Dim st4 As frmWizardSt4 = OpenChild(Of frmWizardSt4)()
+                Assert.Equal(1, st4.pnlPage.Controls.OfType(Of PictureBox)().Count(Function(p) p.Image IsNot Nothing))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TheGeneratorDrawsEachRowIntoTheLabelAt600Dpi()
+        Dim rows As New DataSet
+        rows.Tables.Add().Columns.Add("Code")
+        rows.Tables(0).Rows.Add("I")
+        rows.Tables(0).Rows.Add("WWWWWW")
+        Dim generator As New LabelGenerator(label, rows, 600)
+        Dim dark = Function(image As Bitmap) Enumerable.Range(0, image.Width \ 3).Sum(Function(x) Enumerable.Range(0, image.Height \ 3).Count(Function(y) image.GetPixel(x * 3, y * 3).GetBrightness() < 0.5))
+        Dim first As Bitmap = generator.getLabel(0)
+        Assert.Equal(New Size(1654, 874), first.Size)
+        Assert.True(dark(generator.getLabel(1)) > 3 * dark(first))
+    End Sub
+
+    ''' <summary>
+    ''' The PDFs that CUPS-PDF has written into ~/PDF (the home /etc/passwd gives the user, whatever HOME says).
+    ''' </summary>
+    Private Shared Function PdfCount() As Integer
+        Dim home As String = (From line In File.ReadAllLines("/etc/passwd") Where line.StartsWith(Environment.UserName & ":")).First().Split(":"c)(5)
+        Dim folder As String = home & "/PDF"
+        Return If(Directory.Exists(folder), Directory.GetFiles(folder, "*.pdf").Length, 0)
+    End Function
+
+    Private Shared Function PrintedPdf(ByVal before As Integer) As Boolean
+        For i As Integer = 1 To 60
+            If PdfCount() > before Then Return True
+            Threading.Thread.Sleep(500)
+        Next
+        Return False
+    End Function
+
+    <Fact>
+    Public Sub PrintingIsRefusedWithoutActivationAndPrintsToThePdfQueueBehindIt()
+        Dim st4 As frmWizardSt4 = Nothing
+        Dim rows As New DataSet
+        rows.Tables.Add().Columns.Add("Code")
+        rows.Tables(0).Rows.Add("PRINTED")
+        Run(Sub()
+                st4 = New frmWizardSt4(label, rows, "2")
+                st4.MdiParent = Main
+                st4.Show()
+            End Sub)
+        Dim seen = Answering(DialogResult.OK, Sub() st4.btnPrint.PerformClick())
+        Assert.Equal({Words("frmWizardSt4")("msgPrintDenied")}, seen)
+        Dim before As Integer = PdfCount()
+        Run(Sub()
+                Dim document As Printing.PrintDocument = GetType(frmWizardSt4).GetField("_printDoc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(st4)
+                document.PrinterSettings.PrinterName = "PDF"
+                document.DocumentName = "Ixmevik Labelprint"
+                document.Print()
+            End Sub)
+        Assert.True(PrintedPdf(before))
+    End Sub
+
+    <Fact>
+    Public Sub AlignPrinterSavesItsOffsetsAndPrintsTheCrosshairPage()
+        Dim util As New Utilities
+        util.EditXml("0", "xAsDelta")
+        util.EditXml("0", "yAsDelta")
+        Run(Sub()
+                Dim align As New frmAlignPrinter With {.MdiParent = Main}
+                align.Show()
+                For i As Integer = 1 To 3
+                    align.btnRight.PerformClick()
+                Next
+                align.btnUp.PerformClick()
+                align.btnOk.PerformClick()
+            End Sub)
+        Assert.Equal("3", util.readXmlValue(Documents & "\settings\Settings.xml", "//settings/xAsDelta"))
+        Assert.Equal("1", util.readXmlValue(Documents & "\settings\Settings.xml", "//settings/yAsDelta"))
+        Dim before As Integer = PdfCount()
+        Dim again As frmAlignPrinter = Nothing
+        Run(Sub()
+                again = New frmAlignPrinter With {.MdiParent = Main}
+                again.Show()
+                Assert.Equal("X=3, Y=1", again.lblValues.Text)
+                Dim document As Printing.PrintDocument = GetType(frmAlignPrinter).GetField("_printDocument", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(again)
+                document.PrinterSettings.PrinterName = "PDF"
+            End Sub)
+        Dim seen = Answering(DialogResult.OK, Sub() again.btnTest.PerformClick())
+        Assert.Single(seen)
+        Assert.True(PrintedPdf(before))
+        util.EditXml("0", "xAsDelta")
+        util.EditXml("0", "yAsDelta")
+    End Sub
+
+    <Fact>
+    Public Sub MasterEditorSavesAPageDesign()
+        Dim page As String = Documents & "/pages/MasterTest.xml"
+        Dim master As frmMasterEditor = Nothing
+        Run(Sub()
+                master = New frmMasterEditor With {.MdiParent = Main}
+                master.Show()
+            End Sub)
+        Dim seen = Answering(DialogResult.OK, Sub() master.btnSave.PerformClick(), Sub(f) f.Controls.OfType(Of TextBox)().First().Text = "MasterTest")
+        Try
+            Assert.Equal(Words("frmMasterEditor")("msgSaved"), seen.Last())
+            Dim util As New Utilities
+            Assert.Equal("A4", util.getXmlElement(page, "//page/pagetype").GetAttribute("pagename"))
+            Assert.Equal("Custom", util.getXmlElement(page, "//page/labeltype").GetAttribute("labelname"))
+        Finally
+            IO.File.Delete(page)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ManyRowsFillSeveralSheetsToBrowse()
+        Dim rows As New DataSet
+        rows.Tables.Add().Columns.Add("Code")
+        For i As Integer = 1 To 30
+            rows.Tables(0).Rows.Add("R" & i)
+        Next
+        Run(Sub()
+                Dim st4 As New frmWizardSt4(label, rows, "3") With {.MdiParent = Main}
+                st4.Show()
+                Assert.Equal("1/2", st4.lblPageNav.Text)
+                Assert.Equal(24, st4.pnlPage.Controls.OfType(Of PictureBox)().Count(Function(p) p.Image IsNot Nothing))
+                st4.btnNextPage.PerformClick()
+                Assert.Equal("2/2", st4.lblPageNav.Text)
+                Assert.Equal(6, st4.pnlPage.Controls.OfType(Of PictureBox)().Count(Function(p) p.Image IsNot Nothing))
+                st4.btnPrevPage.PerformClick()
+                Assert.Equal("1/2", st4.lblPageNav.Text)
+            End Sub)
+    End Sub
+End Class
