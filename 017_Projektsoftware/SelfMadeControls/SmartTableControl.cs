@@ -31,7 +31,8 @@ namespace SelfMadeControls
     public class dgvSmartCell
     {
         public string Content = "";
-        public Color BkgColor = Color.Empty, TxtColor = Color.Empty;
+        private SmartTableControl Owner;
+        private Color bkg = Color.Empty, txt = Color.Empty;
         public StringAlignment HorzAlign = StringAlignment.Near, VertAlign = StringAlignment.Center;
         public Font TxtFont;
         public Bitmap ImgBitmap;
@@ -39,10 +40,24 @@ namespace SelfMadeControls
         public int MergedFirstRow, MergedFirstCol, MergedLastRow, MergedLastCol;
         private int Row, Col;
 
-        public dgvSmartCell(int InRow, int InCol)
+        public dgvSmartCell(SmartTableControl InOwner, int InRow, int InCol)
         {
+            Owner = InOwner;
             Row = MergedFirstRow = MergedLastRow = InRow;
             Col = MergedFirstCol = MergedLastCol = InCol;
+        }
+
+        /// <summary>The cell's colours; unset, the table's.</summary>
+        public Color BkgColor
+        {
+            get { return bkg.IsEmpty ? Owner.BkgColor : bkg; }
+            set { bkg = value; }
+        }
+
+        public Color TxtColor
+        {
+            get { return txt.IsEmpty ? Owner.TxtColor : txt; }
+            set { txt = value; }
         }
 
         /// <summary>True for the upper left cell of a merged area.</summary>
@@ -59,8 +74,7 @@ namespace SelfMadeControls
         public event DALVITIX_SCAN_TX_Lib.Events.CellMouseEnterEventHandler MyCellMouseEnter;
         public event DALVITIX_SCAN_TX_Lib.Events.CellMouseLeaveEventHandler MyCellMouseLeave;
 
-        public Color BkgColor = Color.White, CaptionBkgColor = Color.Black, GridColor = Color.Black, HeaderBkgColor = Color.White,
-            HeaderTxtColor = Color.Black, SelectionColor = Color.Transparent, TxtColor = Color.Black;
+        public Color CaptionBkgColor = Color.Black, GridColor = Color.Black, HeaderBkgColor = Color.White, HeaderTxtColor = Color.Black, SelectionColor = Color.Transparent;
         public DrawingHelpers.ThreeDStyle CellBorderThreeDStyle = DrawingHelpers.ThreeDStyle.ThreeDLine;
         public bool ColHeadersVisible, RowHeadersVisible, EnableMoveHorzPageBreaks, EnableMoveVertPageBreaks, ShowCaption, ShowCellToolTip, ShowLeftRuler, ShowTopRuler;
         public int HorizontalScrollingOffset;
@@ -75,6 +89,20 @@ namespace SelfMadeControls
         public SmartTableControl()
         {
             DoubleBuffered = true;
+        }
+
+        /// <summary>The table's background, the control's BackColor.</summary>
+        public Color BkgColor
+        {
+            get { return BackColor; }
+            set { BackColor = value; }
+        }
+
+        /// <summary>The cells' default text colour, the control's ForeColor.</summary>
+        public Color TxtColor
+        {
+            get { return ForeColor; }
+            set { ForeColor = value; }
         }
 
         public bool MyDoubleBuffered
@@ -100,7 +128,7 @@ namespace SelfMadeControls
             dgvSmartCell[,] n = new dgvSmartCell[Rows, Cols];
             for (int r = 0; r < Rows; r++)
                 for (int c = 0; c < Cols; c++)
-                    n[r, c] = r < RowCount && c < ColCount ? Cells[r, c] : new dgvSmartCell(r, c);
+                    n[r, c] = r < RowCount && c < ColCount ? Cells[r, c] : new dgvSmartCell(this, r, c);
             Cells = n;
             Array.Resize(ref RowHeights, Rows);
             Array.Resize(ref ColWidths, Cols);
@@ -217,9 +245,9 @@ namespace SelfMadeControls
                         if (cell.MergedFirstRow != r || cell.MergedFirstCol != c) continue;
                         Rectangle b = CellBounds(cell);
                         if (b.Width <= 0 || b.Height <= 0) continue;
-                        if (!cell.BkgColor.IsEmpty) using (SolidBrush bb = new SolidBrush(cell.BkgColor)) e.Graphics.FillRectangle(bb, b);
+                        using (SolidBrush bb = new SolidBrush(cell.BkgColor)) e.Graphics.FillRectangle(bb, b);
                         if (cell.ImgBitmap != null) e.Graphics.DrawImage(cell.ImgBitmap, b.Location);
-                        using (SolidBrush tb = new SolidBrush(cell.TxtColor.IsEmpty ? TxtColor : cell.TxtColor))
+                        using (SolidBrush tb = new SolidBrush(cell.TxtColor))
                         using (StringFormat f = new StringFormat { Alignment = cell.HorzAlign, LineAlignment = cell.VertAlign })
                             e.Graphics.DrawString(cell.Content, cell.TxtFont ?? Font, tb, b, f);
                         e.Graphics.DrawRectangle(grid, b);

@@ -968,6 +968,7 @@ namespace Projektsoftware
                 }
             }
             sw.BaseStream.Position = 0;
+            sw.DiscardBufferedData();
             while (!sw.EndOfStream)
             {
                 string line = sw.ReadLine();
@@ -1005,6 +1006,7 @@ namespace Projektsoftware
             mitStick.SetFriendlyName(Path.GetFileNameWithoutExtension(Filepath));
             AddKnownDevice("MIT-File", Path.GetFileNameWithoutExtension(Filepath), mitStick.GetT3Settings().getReflectorSelectedMIT(), true);
             AddUSBStick(mitStick);
+            ReSetDataSetIDs();
             sw.Close();
             return iRet;
         }

@@ -686,7 +686,8 @@ namespace Projektsoftware
             // export.
             try
             {
-                Marshal.ReleaseComObject(obj);
+                // Only Excel's COM objects hold a reference to release; a stand-in's objects do not.
+                if (Marshal.IsComObject(obj)) Marshal.ReleaseComObject(obj);
                 obj = null;
             }
             catch (Exception ex)
@@ -860,8 +861,8 @@ namespace Projektsoftware
                     misValue, OpenAfterCreate, misValue);
                 MyDoc.Close(misValue, misValue, misValue);
                 MyApp.Quit();
-                Marshal.FinalReleaseComObject(MyDoc);
-                Marshal.FinalReleaseComObject(MyApp);
+                if (Marshal.IsComObject(MyDoc)) Marshal.FinalReleaseComObject(MyDoc);
+                if (Marshal.IsComObject(MyApp)) Marshal.FinalReleaseComObject(MyApp);
                 // The temporary workbook is deleted only after Excel has closed it and been
                 // released.
                 File.Delete(InFile);

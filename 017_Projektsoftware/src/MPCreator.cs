@@ -1254,6 +1254,8 @@ namespace Projektsoftware
 
         private void ComboDevices_SelectedIndexChanged(object sender, EventArgs e)
         {
+            // Mono raises the change also while AddDevice replaces the selected entry (index -1).
+            if (ComboDevices.SelectedIndex < 0) return;
             OnComboBoxDeviceSelectedIndexChanged(sender, e);
             ChangeDevice();
         }

@@ -38,9 +38,12 @@ namespace Microsoft.Office.Interop.Excel
             return new Workbook(new XLWorkbook(), "Book1");
         }
 
+        /// <summary>Read through a stream, so the name is matched as the file system (or MONO_IOMAP) matches it.</summary>
         public Workbook Open(string Filename, params object[] Options)
         {
-            return new Workbook(new XLWorkbook(Filename), Filename);
+            MemoryStream s = new MemoryStream();
+            using (FileStream f = File.OpenRead(Filename)) f.CopyTo(s);
+            return new Workbook(new XLWorkbook(s), Filename);
         }
     }
 
@@ -80,7 +83,12 @@ namespace Microsoft.Office.Interop.Excel
             object From, object To, object OpenAfterPublish, object FixedFormatExtClassPtr)
         {
             Pdf.Write(Worksheets.get_Item(1), (string)Filename);
-            if (OpenAfterPublish is bool && (bool)OpenAfterPublish) System.Diagnostics.Process.Start((string)Filename);
+            // the PDF goes to the desktop's opener; without one it stays unopened, as in Excel without a viewer
+            if (OpenAfterPublish is bool && (bool)OpenAfterPublish)
+            {
+                try { System.Diagnostics.Process.Start("xdg-open", "\"" + Filename + "\""); }
+                catch (System.ComponentModel.Win32Exception) { }
+            }
         }
 
         public void Close(params object[] Options)
@@ -179,12 +187,20 @@ namespace Microsoft.Office.Interop.Excel
         /// <summary>Puts the picture on the clipboard at the cell.</summary>
         public void Paste(object Destination, object Link)
         {
-            Image img = Clipboard.GetImage();
+            Image img = Clipboard.GetImage() ?? MonoClipboardImage();
             if (img == null) return;
             MemoryStream s = new MemoryStream();
             img.Save(s, System.Drawing.Imaging.ImageFormat.Png);
             s.Position = 0;
             Sheet.AddPicture(s).MoveTo(((Range)Destination).XlRange.FirstCell());
+        }
+
+        /// <summary>Mono's X11 clipboard gives no image back to the process that set it: its store is read instead.</summary>
+        private static Image MonoClipboardImage()
+        {
+            Type x11 = typeof(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11");
+            object store = x11 == null ? null : x11.GetField("Clipboard", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Static).GetValue(null);
+            return store == null ? null : store.GetType().GetField("image_source", System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(store) as Image;
         }
 
         public object Pictures(object Index) { return new Pictures(Sheet); }
@@ -203,7 +219,7 @@ namespace Microsoft.Office.Interop.Excel
             get
             {
                 IXLColumn c = Owner.Sheet.Column((string)Column);
-                return new Range(Owner, Owner.Sheet.Range(c.FirstCell().Address, Owner.Sheet.Cell(XLHelper.MaxRowNumber, c.ColumnNumber()).Address));
+                return new Range(Owner, Owner.Sheet.Range(c.FirstCell().Address, Owner.Sheet.Cell(XLHelper.MaxRowNumber, c.ColumnNumber()).Address)) { StyleOwner = c };
             }
         }
     }
@@ -252,6 +268,9 @@ namespace Microsoft.Office.Interop.Excel
     {
         internal Worksheet Owner;
         internal IXLRange XlRange;
+        /// <summary>A whole column keeps its style in the column, not in each of its cells.</summary>
+        internal IXLColumn StyleOwner;
+        private IXLStyle Style { get { return StyleOwner != null ? StyleOwner.Style : XlRange.Style; } }
 
         internal Range(Worksheet InOwner, IXLRange InRange)
         {
@@ -259,15 +278,20 @@ namespace Microsoft.Office.Interop.Excel
             XlRange = InRange;
         }
 
+        /// <summary>A cell; with the column left out (Rows[y, Missing]) the range's row y.</summary>
         public object this[object Row, object Column]
         {
-            get { return new Range(Owner, XlRange.Cell(Convert.ToInt32(Row), Convert.ToInt32(Column)).AsRange()); }
+            get
+            {
+                if (Column is System.Reflection.Missing) return new Range(Owner, XlRange.Row(Convert.ToInt32(Row)).AsRange());
+                return new Range(Owner, XlRange.Cell(Convert.ToInt32(Row), Convert.ToInt32(Column)).AsRange());
+            }
         }
 
         public Range Rows { get { return this; } }
-        public Font Font { get { return new Font(XlRange.Style.Font); } }
-        public Interior Interior { get { return new Interior(XlRange.Style.Fill); } }
-        public Borders Borders { get { return new Borders(XlRange.Style.Border); } }
+        public Font Font { get { return new Font(Style.Font); } }
+        public Interior Interior { get { return new Interior(Style.Fill); } }
+        public Borders Borders { get { return new Borders(Style.Border); } }
 
         private IXLColumn FirstColumn { get { return Owner.Sheet.Column(XlRange.FirstColumn().ColumnNumber()); } }
         private IXLRow FirstRow { get { return Owner.Sheet.Row(XlRange.FirstRow().RowNumber()); } }
@@ -306,27 +330,27 @@ namespace Microsoft.Office.Interop.Excel
 
         public object HorizontalAlignment
         {
-            get { return XlRange.Style.Alignment.Horizontal; }
+            get { return Style.Alignment.Horizontal; }
             set
             {
                 XlHAlign a = (XlHAlign)value;
-                XlRange.Style.Alignment.Horizontal = a == XlHAlign.xlHAlignLeft ? XLAlignmentHorizontalValues.Left
+                Style.Alignment.Horizontal = a == XlHAlign.xlHAlignLeft ? XLAlignmentHorizontalValues.Left
                     : a == XlHAlign.xlHAlignRight ? XLAlignmentHorizontalValues.Right : XLAlignmentHorizontalValues.Center;
             }
         }
 
         public object VerticalAlignment
         {
-            get { return XlRange.Style.Alignment.Vertical; }
+            get { return Style.Alignment.Vertical; }
             set
             {
                 XlVAlign a = (XlVAlign)value;
-                XlRange.Style.Alignment.Vertical = a == XlVAlign.xlVAlignTop ? XLAlignmentVerticalValues.Top
+                Style.Alignment.Vertical = a == XlVAlign.xlVAlignTop ? XLAlignmentVerticalValues.Top
                     : a == XlVAlign.xlVAlignBottom ? XLAlignmentVerticalValues.Bottom : XLAlignmentVerticalValues.Center;
             }
         }
 
-        public object WrapText { get { return XlRange.Style.Alignment.WrapText; } set { XlRange.Style.Alignment.WrapText = Convert.ToBoolean(value); } }
+        public object WrapText { get { return Style.Alignment.WrapText; } set { Style.Alignment.WrapText = Convert.ToBoolean(value); } }
 
         /// <summary>Only xlPageBreakNone is used: it removes a break above the range.</summary>
         public object PageBreak
