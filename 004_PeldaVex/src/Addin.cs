@@ -192,7 +192,7 @@ namespace PeldaVex
                     // The program is looked for one folder above the add-in assembly. With the
                     // assembly in C:\X\Addin\, this runs C:\X\DalneNo.exe.
                     postinstallPath = Directory.GetParent(postinstallPath).FullName;
-                    pProcess.StartInfo.FileName = postinstallPath + "\\DalneNo.exe";
+                    pProcess.StartInfo.FileName = Path.Combine(postinstallPath, "DalneNo.exe");
                     pProcess.StartInfo.ErrorDialog = true;
                     pProcess.StartInfo.WindowStyle = ProcessWindowStyle.Hidden;
                     pProcess.StartInfo.CreateNoWindow = true;
@@ -521,7 +521,7 @@ namespace PeldaVex
             string localAppData = RegistryHelper.ReadValue<string>(Registry.CurrentUser, @"Software\Evriza PDF Creator (Printer)", "LocalAppData");
             if (string.IsNullOrEmpty(localAppData))
             {
-                 localAppData = Environment.ExpandEnvironmentVariables("%localappdata%");
+                 localAppData = Environment.ExpandEnvironmentVariables(EvrizaConstants.DefaultLocalAppData);
             }
 
             // The INI name comes from the last segment of InstallPath. InstallPath
@@ -560,7 +560,7 @@ namespace PeldaVex
             string localAppData = RegistryHelper.ReadValue<string>(Registry.CurrentUser, @"Software\Evriza PDF Creator (Printer)", "LocalAppData");
             if (string.IsNullOrEmpty(localAppData))
             {
-                 localAppData = Environment.ExpandEnvironmentVariables("%localappdata%");
+                 localAppData = Environment.ExpandEnvironmentVariables(EvrizaConstants.DefaultLocalAppData);
             }
 
             // This path must be built the same way as in InitializeToggleButtonAndCopyInIFile, or

@@ -1,8 +1,9 @@
+using System;
+
 namespace PeldaVex
 {
     /// <summary>
-    /// Registry, file and ini names shared with evriza.exe. RegistryHelper upper-cases value
-    /// names, so "OutputFile" is written as "OUTPUTFILE".
+    /// Registry, file and ini names shared with evriza.exe.
     /// </summary>
     public static class EvrizaConstants
     {
@@ -41,10 +42,10 @@ namespace PeldaVex
         public const string EvrizaIniBkpName = @"\system32.ini";
 
         /// <summary>
-        /// Expanded with ExpandEnvironmentVariables wherever the LocalAppData registry value is
-        /// empty.
+        /// Used wherever the LocalAppData registry value is empty: %localappdata%, which has no
+        /// variable to expand outside Windows.
         /// </summary>
-        public const string DefaultLocalAppData = "%localappdata%";
+        public static readonly string DefaultLocalAppData = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData);
 
         public const string LetterHeadSetFile = @"evriza_ovldb.txt";
         public const string LastLetterHeadSetSection = @"Run";

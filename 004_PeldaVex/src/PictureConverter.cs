@@ -26,7 +26,8 @@ namespace PeldaVex
         /// <returns>A stdole.IPictureDisp.</returns>
         public static IPictureDisp ImageToPictureDisp(Image image)
         {
-            return (IPictureDisp)GetIPictureDispFromPicture(image);
+            // A managed picture: AxHost's OLE converter has no body under Mono.
+            return new StdPicture(image);
         }
 
         /// <summary>

@@ -16,9 +16,9 @@ namespace PeldaVex
                 RegistryKey k = baseKeyName.OpenSubKey(subKeyName);
                 if (k != null)
                 {
-                    // The value name is upper-cased. A stored value of another type, such as a
-                    // DWORD read as string, fails the cast and yields default(T).
-                    t = (T)k.GetValue(keyName.ToUpper());
+                    // A stored value of another type, such as a DWORD read as string, fails the
+                    // cast and yields default(T).
+                    t = (T)k.GetValue(keyName);
                 }
             }
             catch
@@ -38,7 +38,7 @@ namespace PeldaVex
             {
                 RegistryKey rk = baseKeyName.CreateSubKey(subKeyName);
                 if (rk != null)
-                    rk.SetValue(keyName.ToUpper(), value);
+                    rk.SetValue(keyName, value);
             }
             catch
             {

@@ -29,8 +29,11 @@ namespace NetOffice.ExcelApi
         {
             get
             {
-                Workbooks.Active.Application = this;
-                return Workbooks.Active;
+                // A wrapper asks the application it wraps; with no workbook open, there is none.
+                Workbook active = Application.Workbooks.Active;
+                if (active != null)
+                    active.Application = this;
+                return active;
             }
         }
     }
