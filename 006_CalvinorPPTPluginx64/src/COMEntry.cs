@@ -198,7 +198,11 @@ namespace CalvinorPPTPlugin_x64
 
         public void OpenWebsite()
         {
-            System.Diagnostics.Process.Start(Common.GetConfigValue("WebSite"));
+            // Mono's shell execute can't open an address; the desktop's xdg-open does.
+            if (Environment.OSVersion.Platform == PlatformID.Unix)
+                System.Diagnostics.Process.Start("xdg-open", Common.GetConfigValue("WebSite"));
+            else
+                System.Diagnostics.Process.Start(Common.GetConfigValue("WebSite"));
         }
 
         private void UploadAttachmentsTaskFunc(object obj)
@@ -623,7 +627,7 @@ namespace CalvinorPPTPlugin_x64
             string strAppName = Common.GetConfigValue("appName");
             string strLancher = Common.GetConfigValue("lancher");
             //判断WIN64/WIN32
-            if (Detect3264() == "64")
+            if (Environment.Is64BitOperatingSystem)
                 strRegPath = string.Format("SOFTWARE\\Wow6432Node\\{0}", strAppName);
             else
                 strRegPath = string.Format("SOFTWARE\\{0}", strAppName);
@@ -635,7 +639,7 @@ namespace CalvinorPPTPlugin_x64
                     // A missing InstallPath value throws on ToString and leads to the failure
                     // message; a missing key does nothing and shows no message.
                     strInstallPath = oKey.GetValue("InstallPath").ToString();
-                    System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo(strInstallPath + string.Format("\\{0}", strLancher)) { WorkingDirectory = strInstallPath });
+                    System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo(Path.Combine(strInstallPath, strLancher)) { WorkingDirectory = strInstallPath });
                 }
             }
             catch (Exception)

@@ -281,7 +281,11 @@ namespace AlvoLia
 
 		public void OpenWebsite()
 		{
-			Process.Start(Common.GetConfigValue("WebSite"));
+			// Mono's shell execute can't open an address; the desktop's xdg-open does.
+			if (Environment.OSVersion.Platform == PlatformID.Unix)
+				Process.Start("xdg-open", Common.GetConfigValue("WebSite"));
+			else
+				Process.Start(Common.GetConfigValue("WebSite"));
 		}
 
         /// <summary>
@@ -790,7 +794,7 @@ namespace AlvoLia
             string str_toReg = "";
             string appName = Common.GetConfigValue("appName");
             string lancher = Common.GetConfigValue("lancher");
-            if (Detect3264() == "64")
+            if (Environment.Is64BitOperatingSystem)
                 str_toReg = string.Format(@"SOFTWARE\Wow6432Node\{0}", appName);
             else
                 str_toReg = string.Format(@"SOFTWARE\{0}", appName);
@@ -802,7 +806,7 @@ namespace AlvoLia
                     str_InstallPath = _rk_local.GetValue("InstallPath").ToString();
                     // The working directory is set to the install folder so the launcher can find
                     // its files relative to it.
-                    ProcessStartInfo processInfo = new ProcessStartInfo(str_InstallPath + string.Format(@"\{0}",lancher));
+                    ProcessStartInfo processInfo = new ProcessStartInfo(Path.Combine(str_InstallPath, lancher));
                     processInfo.WorkingDirectory = str_InstallPath;
                     Process.Start(processInfo);
                 }

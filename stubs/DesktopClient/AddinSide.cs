@@ -52,14 +52,18 @@ namespace DesktopClient
                 Install();
                 return;
             }
+            NamedPipeServerStream server = new NamedPipeServerStream(PipeName, PipeDirection.In, NamedPipeServerStream.MaxAllowedServerInstances);
             Console.WriteLine("add-in side on pipe " + PipeName + ", disk " + Folder);
             while (true)
             {
                 JObject request;
-                using (NamedPipeServerStream server = new NamedPipeServerStream(PipeName, PipeDirection.In, 1))
+                server.WaitForConnection();
+                // The next request may come at once and an add-in gives the pipe 1 ms, so the next
+                // instance listens before this one is read.
+                using (NamedPipeServerStream current = server)
                 {
-                    server.WaitForConnection();
-                    request = JObject.Parse(new StreamReader(server).ReadToEnd());
+                    server = new NamedPipeServerStream(PipeName, PipeDirection.In, NamedPipeServerStream.MaxAllowedServerInstances);
+                    request = JObject.Parse(new StreamReader(current).ReadToEnd());
                 }
                 JObject reply = new JObject { { "from", PipeName }, { "id", request["id"] }, { "action", request["action"] } };
                 try
@@ -105,7 +109,8 @@ namespace DesktopClient
                 case "create_upload":
                 case "create_upload_and_share":
                     string uploadId = Guid.NewGuid().ToString("N");
-                    uploads[uploadId] = new JArray(data["src_paths"].Select(path => Upload((string)path, ++gid)));
+                    long group = ++gid;
+                    uploads[uploadId] = new JArray(data["src_paths"].Select(path => Upload((string)path, group)));
                     reply["data"] = new JObject { { "upload_id", uploadId } };
                     return "OK";
                 case "query_upload":

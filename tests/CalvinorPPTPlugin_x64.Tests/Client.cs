@@ -1,0 +1,61 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using System.Threading;
+using Microsoft.Win32;
+
+namespace CalvinorPPTPlugin_x64.Tests
+{
+    /// <summary>
+    /// The desktop client stand-in and the example, started as a user starts them; and a client
+    /// installed where none answers. The Excel add-in's and the library's tests share this file.
+    /// </summary>
+    static class Client
+    {
+        public static Process Start(string program, string arguments)
+        {
+            return Process.Start(new ProcessStartInfo(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, program), arguments)
+            {
+                UseShellExecute = false,
+                RedirectStandardOutput = true
+            });
+        }
+
+        /// <summary>
+        /// The client's add-in side on its own cloud-disk folder; it listens once it has said so.
+        /// </summary>
+        public static Process StartAddinSide(string disk, string option = "")
+        {
+            Process client = Start("DesktopClient.exe", "addin \"" + disk + "\" " + option);
+            client.StandardOutput.ReadLine();
+            return client;
+        }
+
+        /// <summary>
+        /// Installs a launcher that only leaves a mark in its folder, runs what should start it,
+        /// and tells whether it was started.
+        /// </summary>
+        public static bool StartsTheLauncher(System.Action run)
+        {
+            string key = Environment.Is64BitOperatingSystem ? @"SOFTWARE\Wow6432Node\Calvinor" : @"SOFTWARE\Calvinor";
+            string install = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "CalvinorInstall")).FullName;
+            string launcher = Path.Combine(install, "DesktopClient.exe"), mark = Path.Combine(install, "started.txt");
+            File.WriteAllText(launcher, "#!/bin/sh\necho started > started.txt\n");
+            Process.Start("chmod", "+x \"" + launcher + "\"").WaitForExit();
+            File.Delete(mark);
+            using (RegistryKey setup = Registry.LocalMachine.CreateSubKey(key))
+                setup.SetValue("InstallPath", install);
+            try
+            {
+                run();
+                for (int i = 0; i < 50 && !File.Exists(mark); i++)
+                    Thread.Sleep(100);
+                return File.Exists(mark);
+            }
+            finally
+            {
+                Registry.LocalMachine.DeleteSubKeyTree(key);
+            }
+        }
+    }
+}
