@@ -1,10 +1,14 @@
-// Stand-in for the desktop client's side for the Office add-ins: requests come as JSON on its named pipe; an upload copies the files into the cloud disk's folder, a share is a link to files in it; each reply goes to the request's own pipe.
+// Stand-in for the desktop client's side for the Office add-ins: requests come as JSON on its named pipe; an upload puts the files on the cloud disk (stubs/Netdisk) through its own calls, a share is a link to files on it; each reply goes to the request's own pipe.
 using System;
 using System.Collections.Generic;
 using System.IO;
 using System.IO.Pipes;
 using System.Linq;
 using Microsoft.Win32;
+using Nano.Xapi;
+using Nano.Xapi.Netdisk;
+using Nano.Xapi.Netdisk.Api;
+using Nano.Xapi.Netdisk.Model;
 using Newtonsoft.Json.Linq;
 
 namespace DesktopClient
@@ -14,15 +18,14 @@ namespace DesktopClient
         public const string PipeName = "calvinor-client-main-pipe";
 
         /// <summary>
-        /// The cloud disk's folder: the first argument, else $CALVINOR_DISK, else calvinor-disk in the temp folder.
+        /// The space the uploads go to, as the sync names it (gid:0).
         /// </summary>
-        readonly string Folder;
+        const long Space = 0;
         readonly bool LoggedIn;
         readonly bool install;
 
         readonly Dictionary<string, JArray> uploads = new Dictionary<string, JArray>();
         readonly Dictionary<string, JObject> shares = new Dictionary<string, JObject>();
-        long gid;
 
         /// <summary>
         /// As the client's setup does: its folder becomes InstallPath under HKLM\SOFTWARE\[Wow6432Node\]Calvinor, where the add-ins look for it.
@@ -37,7 +40,8 @@ namespace DesktopClient
 
         public AddinSide(string[] args)
         {
-            Folder = args.FirstOrDefault(a => !a.StartsWith("--")) ?? Environment.GetEnvironmentVariable("CALVINOR_DISK") ?? Path.Combine(Path.GetTempPath(), "calvinor-disk");
+            // The cloud disk of the host named first (127.0.0.1, the add-ins' ServerIp, when none): $CALVINOR_DISK/<host>.
+            CalviNor.Init(new ServerConfig { Host = args.FirstOrDefault(a => !a.StartsWith("--")) ?? "127.0.0.1" });
             LoggedIn = !args.Contains("--not-logged-in");
             install = args.Contains("--install");
         }
@@ -53,7 +57,7 @@ namespace DesktopClient
                 return;
             }
             NamedPipeServerStream server = new NamedPipeServerStream(PipeName, PipeDirection.In, NamedPipeServerStream.MaxAllowedServerInstances);
-            Console.WriteLine("add-in side on pipe " + PipeName + ", disk " + Folder);
+            Console.WriteLine("add-in side on pipe " + PipeName + ", disk " + CalviNor.Agent.Context.Root);
             while (true)
             {
                 JObject request;
@@ -109,8 +113,7 @@ namespace DesktopClient
                 case "create_upload":
                 case "create_upload_and_share":
                     string uploadId = Guid.NewGuid().ToString("N");
-                    long group = ++gid;
-                    uploads[uploadId] = new JArray(data["src_paths"].Select(path => Upload((string)path, group)));
+                    uploads[uploadId] = new JArray(data["src_paths"].Select(path => Upload((string)path)));
                     reply["data"] = new JObject { { "upload_id", uploadId } };
                     return "OK";
                 case "query_upload":
@@ -121,11 +124,11 @@ namespace DesktopClient
                 case "create_share":
                 case "create_upload_share":
                     string shareId = Guid.NewGuid().ToString("N");
-                    string[] paths = data["server_paths"].Select(p => Path.Combine(Folder, ((string)p).TrimStart('/'))).ToArray();
-                    // A share made from an upload is open; one made on its own gets a password.
-                    shares[shareId] = !paths.Any() || !paths.All(File.Exists) ? null : new JObject
+                    NdFsInfoResponse[] items = data["server_paths"].Select(p => CalviNor.Agent.fs.InfoByPath((long)data["gid"], (string)p)).ToArray();
+                    // A share made from an upload is open; one made on its own gets a password. One file's link is its content.
+                    shares[shareId] = !items.Any() || !items.All(i => i.Succeeded) ? null : new JObject
                     {
-                        { "url", new Uri(paths.Length == 1 ? paths[0] : Folder).AbsoluteUri },
+                        { "url", new Uri(items.Length == 1 ? Path.Combine(CalviNor.Agent.Context.Root, "blobs", items[0].Item.Stor) : CalviNor.Agent.Context.Root).AbsoluteUri },
                         { "passwd", action == "create_share" ? new Random().Next(1000, 10000).ToString() : "" },
                         { "expire_time", DateTime.Now.AddDays(7).ToString("yyyy-MM-dd HH:mm:ss") }
                     };
@@ -143,17 +146,24 @@ namespace DesktopClient
         }
 
         /// <summary>
-        /// Copies the file to the top of the disk: status 5 (done) with its server path, or 4 (error).
+        /// Uploads the file to the top of the disk as the sync does, part by part: status 5 (done) with its server path, or 4 (error).
         /// </summary>
-        JObject Upload(string path, long gid)
+        JObject Upload(string path)
         {
-            JObject file = new JObject { { "path", path }, { "gid", gid } };
+            JObject file = new JObject { { "path", path }, { "gid", Space } };
             try
             {
-                Directory.CreateDirectory(Folder);
-                File.Copy(path, Path.Combine(Folder, Path.GetFileName(path)), true);
+                Content content = new Content { Data = File.ReadAllBytes(path) };
+                string serverPath = "/" + Path.GetFileName(path);
+                List<NdRequestUploadPartInfo> parts = XUfa.MakeAllParts(content.Data.Length, XDisk.PartSize, content.OnReadPart);
+                NdRequestUploadResponse rsp = CalviNor.Agent.fs.RequestUploadByPath(Space, serverPath, true, true, content.Data.Length, XDisk.Now, XDisk.Now, parts, false);
+                if (rsp.Succeeded && !rsp.Existed)
+                    rsp.Stat = CalviNor.Agent.fs.CommitUploadByPath(Space, serverPath, true, true, content.Data.Length, rsp.UploadId, XDisk.Now, XDisk.Now,
+                        parts.Select((p, i) => CalviNor.ufa.UploadPart(rsp.Nodes[0].Addr, rsp.UploadId, i, p.Size, p.Size, p.Sha1, content).CommitId).ToList(), false).Stat;
+                if (!rsp.Succeeded)
+                    throw new IOException(rsp.Stat + " " + path);
                 file["status"] = 5;
-                file["serverpath"] = "/" + Path.GetFileName(path);
+                file["serverpath"] = serverPath;
             }
             catch (Exception e)
             {
@@ -161,6 +171,21 @@ namespace DesktopClient
                 Console.WriteLine(e.Message);
             }
             return file;
+        }
+
+        class Content : XUfa.IUploadPartDelegate
+        {
+            public byte[] Data;
+
+            public int OnReadPart(int index, int pos, int length, byte[] buffer, int offset)
+            {
+                Array.Copy(Data, (long)index * XDisk.PartSize + pos, buffer, offset, length);
+                return length;
+            }
+
+            public void OnProgress(int index, int pos)
+            {
+            }
         }
     }
 }

@@ -6,7 +6,7 @@ namespace DesktopClient
     public class Program
     {
         /// <summary>
-        /// DesktopClient.exe [addin] [DISK_FOLDER] [--not-logged-in]
+        /// DesktopClient.exe [addin] [DISK_HOST] [--not-logged-in] [--install]
         /// DesktopClient.exe service SERVICE_EXE pipes|tcp FOLDER [ACTION_JSON ...]
         /// </summary>
         public static int Main(string[] args)

@@ -20,7 +20,7 @@ namespace AlvoLia.Tests
     public class COMEntryTests : IDisposable
     {
         static readonly string Dir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "AlvoLia.Tests")).FullName;
-        readonly string disk = Path.Combine(Dir, "disk" + Guid.NewGuid().ToString("N"));
+        readonly string disk = "disk" + Guid.NewGuid().ToString("N");
         readonly string book = Path.Combine(Dir, "book.xlsx");
         readonly Application application = new Application();
         readonly COMEntry addin = new COMEntry();
@@ -76,7 +76,7 @@ namespace AlvoLia.Tests
             button.Execute();
 
             Assert.Equal("文件上传: book.xlsx已成功上传至网盘", Screen.NextMessageBox(20000));
-            Assert.True(File.Exists(Path.Combine(disk, "book.xlsx")));
+            Assert.NotNull(Client.Stored(disk, "/book.xlsx"));
         }
 
         [Fact]
@@ -108,7 +108,7 @@ namespace AlvoLia.Tests
 
             Assert.Equal("文件上传: book.xlsx已成功上传至网盘", Upload());
             Assert.True(File.GetLastWriteTime(book).Year > 2000);
-            Assert.True(File.Exists(Path.Combine(disk, "book.xlsx")));
+            Assert.NotNull(Client.Stored(disk, "/book.xlsx"));
         }
 
         [Fact]

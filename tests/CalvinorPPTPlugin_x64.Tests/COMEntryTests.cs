@@ -20,7 +20,7 @@ namespace CalvinorPPTPlugin_x64.Tests
     public class COMEntryTests : IDisposable
     {
         static readonly string Dir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "CalvinorPPTPlugin_x64.Tests")).FullName;
-        readonly string disk = Path.Combine(Dir, "disk" + Guid.NewGuid().ToString("N"));
+        readonly string disk = "disk" + Guid.NewGuid().ToString("N");
         readonly string deck = Path.Combine(Dir, "deck.pptx");
         readonly Application application = new Application();
         readonly COMEntry addin = new COMEntry();
@@ -72,7 +72,7 @@ namespace CalvinorPPTPlugin_x64.Tests
             button.Execute();
 
             Assert.Equal("文件上传: deck.pptx已成功上传至网盘", Screen.NextMessageBox(20000));
-            Assert.True(File.Exists(Path.Combine(disk, "deck.pptx")));
+            Assert.NotNull(Client.Stored(disk, "/deck.pptx"));
         }
 
         [Fact]
@@ -108,7 +108,7 @@ namespace CalvinorPPTPlugin_x64.Tests
             Assert.False(addin.OnGetPressedBtn(null));
 
             Assert.Equal("文件上传: deck.pptx已成功上传至网盘", Screen.NextMessageBox(20000));
-            Assert.Equal("Slide one", File.ReadAllText(Path.Combine(disk, "deck.pptx")));
+            Assert.Equal("Slide one", File.ReadAllText(Client.Stored(disk, "/deck.pptx")));
             Thread.Sleep(500);
             Assert.True(addin.OnGetPressedBtn(null));
         }
@@ -142,7 +142,7 @@ namespace CalvinorPPTPlugin_x64.Tests
             File.Delete(deck);
 
             Assert.Equal("文件不存在: 请先将文档保存至本地，再选择“上传至网盘”", Upload());
-            Assert.False(Directory.Exists(disk));
+            Assert.Null(Client.Stored(disk, "/deck.pptx"));
         }
 
         [Fact]

@@ -3,6 +3,8 @@ using System.Diagnostics;
 using System.IO;
 using System.Threading;
 using Microsoft.Win32;
+using Nano.Xapi.Netdisk;
+using Nano.Xapi.Netdisk.Model;
 
 namespace CalvinorPPTPlugin_x64.Tests
 {
@@ -22,13 +24,23 @@ namespace CalvinorPPTPlugin_x64.Tests
         }
 
         /// <summary>
-        /// The client's add-in side on its own cloud-disk folder; it listens once it has said so.
+        /// The client's add-in side on the cloud disk of its own host; it listens once it has said so.
         /// </summary>
         public static Process StartAddinSide(string disk, string option = "")
         {
-            Process client = Start("DesktopClient.exe", "addin \"" + disk + "\" " + option);
+            Process client = Start("DesktopClient.exe", "addin " + disk + " " + option);
             client.StandardOutput.ReadLine();
             return client;
+        }
+
+        /// <summary>
+        /// Where the content of a file on that cloud disk is kept, or null when the disk has no such file.
+        /// </summary>
+        public static string Stored(string disk, string path)
+        {
+            CalviNor.Init(new ServerConfig { Host = disk });
+            NdFsInfoResponse info = CalviNor.Agent.fs.InfoByPath(0, path);
+            return info.Succeeded ? Path.Combine(CalviNor.Agent.Context.Root, "blobs", info.Item.Stor) : null;
         }
 
         /// <summary>

@@ -12,7 +12,7 @@ namespace EldaVia.Tests
     public class ExampleTests : IDisposable
     {
         static readonly string Dir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "EldaVia.Tests")).FullName;
-        readonly string disk = Path.Combine(Dir, "disk" + Guid.NewGuid().ToString("N"));
+        readonly string disk = "disk" + Guid.NewGuid().ToString("N");
         readonly string report = Path.Combine(Dir, "report.txt");
         Process client;
 
@@ -52,8 +52,8 @@ namespace EldaVia.Tests
             Assert.Equal("query_upload: OK", lines[2]);
             Assert.StartsWith("  " + report + " -> /report.txt (status 5, gid ", lines[3]);
             Assert.Equal("create_share, query_share: OK", lines[4]);
-            Assert.Matches("^" + new Uri(Path.Combine(disk, "report.txt")).AbsoluteUri + @" 密码:\d{4} 过期时间:\d{4}-\d\d-\d\d \d\d:\d\d:\d\d$", lines[5]);
-            Assert.Equal("report", File.ReadAllText(Path.Combine(disk, "report.txt")));
+            Assert.Matches("^" + new Uri(Client.Stored(disk, "/report.txt")).AbsoluteUri + @" 密码:\d{4} 过期时间:\d{4}-\d\d-\d\d \d\d:\d\d:\d\d$", lines[5]);
+            Assert.Equal("report", File.ReadAllText(Client.Stored(disk, "/report.txt")));
         }
 
         [Fact]
@@ -65,7 +65,7 @@ namespace EldaVia.Tests
 
             Assert.StartsWith("create_upload_and_share: ", lines[1]);
             Assert.Equal("create_upload_share, query_share: OK", lines[4]);
-            Assert.Matches("^" + new Uri(Path.Combine(disk, "report.txt")).AbsoluteUri + @" 过期时间:\S+ \S+$", lines[5]);
+            Assert.Matches("^" + new Uri(Client.Stored(disk, "/report.txt")).AbsoluteUri + @" 过期时间:\S+ \S+$", lines[5]);
         }
 
         [Fact]
@@ -75,7 +75,7 @@ namespace EldaVia.Tests
 
             string[] lines = Example("\"" + Path.Combine(Dir, "missing.txt") + "\"");
 
-            Assert.EndsWith("(status 4, gid 1)", lines[3]);
+            Assert.EndsWith("(status 4, gid 0)", lines[3]);
             Assert.Equal("create_share, query_share: ERR_SHARE_FAILED", lines[4]);
         }
 
