@@ -11,7 +11,7 @@ out=$(mktemp -d)
 status=0
 for proj in $(grep -o 'tests/[^"]*proj' Parts.slnx); do
   dir=$(dirname "$proj"); name=$(basename "${proj%.*}")
-  HOME=$(mktemp -d) xvfb-run -a mono "$runner" "$dir/bin/Debug/net48/$name.dll" -noshadow -xml "$out/$name.xml" || status=1
+  HOME=$(mktemp -d) timeout 1200 xvfb-run -a mono "$runner" "$dir/bin/Debug/net48/$name.dll" -noshadow -xml "$out/$name.xml" || status=1
 done
 python3 - "$out" <<'PY'
 import glob, sys, xml.etree.ElementTree as ET

@@ -10,11 +10,11 @@ namespace System.Windows.Forms.DataVisualization.Charting
     public enum SeriesChartType { Column, Line, FastLine }
     public enum MarkerStyle { None, Square, Circle }
     public enum ChartValueType { Auto, Int32 }
-    public enum Docking { Top, Right, Bottom, Left }
+    public enum Docking { Top, Right, Bottom }
     public enum DateTimeIntervalType { Auto, Number }
     public enum ChartElementType { Nothing, DataPoint, AxisLabels }
     [Flags]
-    public enum LabelAutoFitStyles { None = 0, IncreaseFont = 1, DecreaseFont = 2, OffsetLabels = 4, LabelsAngleStep30 = 8, LabelsAngleStep45 = 16, LabelsAngleStep90 = 32, WordWrap = 64 }
+    public enum LabelAutoFitStyles { IncreaseFont = 1, DecreaseFont = 2, LabelsAngleStep30 = 8, LabelsAngleStep45 = 16, WordWrap = 64 }
 
     public class ChartNamedElement
     {
@@ -217,8 +217,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
 
     public class ToolTipEventArgs : EventArgs
     {
-        public int X { get; set; }
-        public int Y { get; set; }
         public string Text { get; set; }
         public HitTestResult HitTestResult { get; set; }
     }
@@ -274,7 +272,7 @@ namespace System.Windows.Forms.DataVisualization.Charting
                 text = (hit.Series.ToolTip ?? "").Replace("#VALX", point.XValue.ToString())
                     .Replace("#VAL{N2}", point.YValues[0].ToString("N2")).Replace("#VAL", point.YValues[0].ToString());
             }
-            ToolTipEventArgs args = new ToolTipEventArgs { X = e.X, Y = e.Y, Text = text, HitTestResult = hit };
+            ToolTipEventArgs args = new ToolTipEventArgs { Text = text, HitTestResult = hit };
             GetToolTipText?.Invoke(this, args);
             if (args.Text != m_toolTipText)
             {

@@ -38,12 +38,23 @@ namespace Microsoft.Office.Interop.Excel
             return new Workbook(new XLWorkbook(), "Book1");
         }
 
-        /// <summary>Read through a stream, so the name is matched as the file system (or MONO_IOMAP) matches it.</summary>
         public Workbook Open(string Filename, params object[] Options)
         {
             MemoryStream s = new MemoryStream();
-            using (FileStream f = File.OpenRead(Filename)) f.CopyTo(s);
+            using (FileStream f = File.OpenRead(OnDisk(Filename))) f.CopyTo(s);
             return new Workbook(new XLWorkbook(s), Filename);
+        }
+
+        /// <summary>The path with each existing folder and file matched without regard to case, as Windows matches names.</summary>
+        internal static string OnDisk(string Filename)
+        {
+            string path = Path.GetPathRoot(Path.GetFullPath(Filename));
+            foreach (string part in Path.GetFullPath(Filename).Substring(path.Length).Split(Path.DirectorySeparatorChar))
+            {
+                string found = Directory.Exists(path) ? Array.Find(Directory.GetFileSystemEntries(path), e => string.Equals(Path.GetFileName(e), part, StringComparison.OrdinalIgnoreCase)) : null;
+                path = found ?? Path.Combine(path, part);
+            }
+            return path;
         }
     }
 
@@ -74,7 +85,7 @@ namespace Microsoft.Office.Interop.Excel
 
         public void SaveAs(object Filename, params object[] Options)
         {
-            Book.SaveAs((string)Filename + (Path.HasExtension((string)Filename) ? "" : ".xlsx"));
+            Book.SaveAs(Workbooks.OnDisk((string)Filename + (Path.HasExtension((string)Filename) ? "" : ".xlsx")));
             FullName = (string)Filename;
         }
 

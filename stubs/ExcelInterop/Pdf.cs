@@ -23,6 +23,8 @@ namespace Microsoft.Office.Interop.Excel
             IXLWorksheet ws = Sheet.Sheet;
             IXLRange used = ws.RangeUsed() ?? ws.Range(1, 1, 1, 1);
             int rows = used.LastRow().RowNumber(), cols = used.LastColumn().ColumnNumber();
+            // a merged cell's text reaches down to the merge's last row, below the last row with a value
+            rows = Math.Max(rows, ws.MergedRanges.Select(m => m.LastRow().RowNumber()).DefaultIfEmpty(0).Max());
             double[] x = new double[cols + 1], y = new double[rows + 1];
             for (int c = 1; c <= cols; c++) x[c] = x[c - 1] + ws.Column(c).Width * 7 * 0.75;
             for (int r = 1; r <= rows; r++) y[r] = y[r - 1] + ws.Row(r).Height;

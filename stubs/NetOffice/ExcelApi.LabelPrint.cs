@@ -66,9 +66,9 @@ namespace NetOffice.ExcelApi
             get { return new Range { Sheet = Sheet, Row = Convert.ToInt32(RowIndex), Column = Convert.ToInt32(ColumnIndex), RowCount = 1, ColumnCount = 1 }; }
         }
 
-        public Range Rows { get { return new Range { Sheet = Sheet, RowCount = RowCount, ColumnCount = RowCount }; } }
+        public Range Rows { get { return new Range { Sheet = Sheet, Row = Row, Column = Column, RowCount = RowCount, ColumnCount = RowCount }; } }
 
-        public Range Columns { get { return new Range { Sheet = Sheet, RowCount = ColumnCount, ColumnCount = ColumnCount }; } }
+        public Range Columns { get { return new Range { Sheet = Sheet, Row = Row, Column = Column, RowCount = ColumnCount, ColumnCount = ColumnCount }; } }
 
         public int Count { get { return RowCount; } }
 

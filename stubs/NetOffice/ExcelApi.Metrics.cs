@@ -13,14 +13,6 @@ namespace NetOffice.ExcelApi.Enums
     public enum XlChartType { xlLine = 4, xlColumnClustered = 51 }
 }
 
-namespace NetOffice.ExcelApi.Tools
-{
-    /// <summary>
-    /// NetOffice's add-in tools; the metrics window only imports the namespace.
-    /// </summary>
-    static class MetricsImports { }
-}
-
 namespace NetOffice.ExcelApi
 {
     public partial class Workbooks

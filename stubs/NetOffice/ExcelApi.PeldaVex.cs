@@ -60,5 +60,14 @@ namespace NetOffice.ExcelApi
         {
             Package.PrintTo(Application.ActivePrinter);
         }
+
+        /// <summary>
+        /// Prints to the printer given in place of the active one; the other arguments are left
+        /// out (Type.Missing).
+        /// </summary>
+        public void PrintOut(object From, object To, object Copies, object Preview, string ActivePrinter)
+        {
+            Package.PrintTo(ActivePrinter);
+        }
     }
 }

@@ -41,8 +41,4 @@ namespace NetOffice.WordApi
     {
         public string FullName { get; internal set; }
     }
-
-    public partial class Window
-    {
-    }
 }

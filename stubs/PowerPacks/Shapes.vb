@@ -111,9 +111,9 @@ Namespace Microsoft.VisualBasic.PowerPacks
             owner.Invalidate()
         End Sub
 
-        Friend Sub MoveToFront(value As Shape, front As Boolean)
+        Friend Sub MoveToBack(value As Shape)
             items.Remove(value)
-            If front Then items.Add(value) Else items.Insert(0, value)
+            items.Insert(0, value)
             owner.Invalidate()
         End Sub
 
@@ -211,11 +211,7 @@ Namespace Microsoft.VisualBasic.PowerPacks
         End Property
 
         Public Sub SendToBack()
-            If parentValue IsNot Nothing Then parentValue.Shapes.MoveToFront(Me, False)
-        End Sub
-
-        Public Sub BringToFront()
-            If parentValue IsNot Nothing Then parentValue.Shapes.MoveToFront(Me, True)
+            If parentValue IsNot Nothing Then parentValue.Shapes.MoveToBack(Me)
         End Sub
 
         Protected Sub Changed()

@@ -154,8 +154,12 @@ namespace Calvinor.Tests
             string path = Sample("open.docx");
             Word.Application word = new Word.Application(new COMObject("Word.Application"));
             word.Documents.Open(path, false, false);
-            Send("checkFileIsOpen", new JObject { ["path"] = path, ["info"] = "client" });
-            Assert.True((bool)Next("CheckFileOpenRet")["stat"]);
+            // asked twice, it is still watched once
+            for (int i = 0; i < 2; i++)
+            {
+                Send("checkFileIsOpen", new JObject { ["path"] = path, ["info"] = "client" });
+                Assert.True((bool)Next("CheckFileOpenRet")["stat"]);
+            }
             CloseIsReported("", path, () => word.ActiveWindow.Close());
         }
 

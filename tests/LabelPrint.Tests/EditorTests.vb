@@ -198,6 +198,8 @@ Public Class EditorTests
                 Assert.Equal(editor.cboFontFamily.Items(0), text.Font.FontFamily.Name)
                 Answering(DialogResult.OK, Sub() editor.btnForeColor.PerformClick(), Sub(f) editor.dlgForeColor.Color = Color.Red)
                 Assert.Equal(Color.Red.ToArgb(), text.ForeColor.ToArgb())
+                Answering(DialogResult.OK, Sub() editor.btnBackColor.PerformClick(), Sub(f) editor.dlgColor.Color = Color.Yellow)
+                Assert.Equal(Color.Yellow.ToArgb(), editor.pnlLabel.BackColor.ToArgb())
                 For Each undone In {"color", "family", "size", "strike", "underline", "italic", "bold"}
                     editor.btnUndo.PerformClick()
                 Next

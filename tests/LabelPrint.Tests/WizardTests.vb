@@ -222,6 +222,13 @@ Public Class WizardTests
                 Assert.Equal(6, st4.pnlPage.Controls.OfType(Of PictureBox)().Count(Function(p) p.Image IsNot Nothing))
                 st4.btnPrevPage.PerformClick()
                 Assert.Equal("1/2", st4.lblPageNav.Text)
+                ' A click on the fourth place starts the rows there; the amount (shown with a licence) limits them.
+                Dim filled = Function() st4.pnlPage.Controls.OfType(Of PictureBox)().Where(Function(p) p.Image IsNot Nothing).Select(Function(p) p.Name).ToList()
+                GetType(frmWizardSt4).GetMethod("labelMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(st4, {st4.pnlPage.Controls("Picture_3"), EventArgs.Empty})
+                Assert.Equal(21, filled().Count)
+                Assert.Equal("Picture_3", filled().First())
+                st4.nmrAmount.Value = 5
+                Assert.Equal({"Picture_0", "Picture_1", "Picture_2", "Picture_3", "Picture_4"}, filled())
             End Sub)
     End Sub
 End Class

@@ -154,6 +154,7 @@ namespace Metrics.Tests
             viewer.ResetExportProgress();
             viewer.ExportReportAsExcel(file, worker);
             Application.DoEvents();
+            Assert.Equal(100, progress);
             using (XLWorkbook book = new XLWorkbook(file))
             {
                 Assert.Equal(new[] { "Summary", "Traffic", "Day Hours Traffic", "Week Days Traffic", "Top Recipients", "Top Categories", "Conversation Stats", "Reply Stats", "Word Stats", "Emails Age" },

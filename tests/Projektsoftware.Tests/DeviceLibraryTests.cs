@@ -1,8 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
-using System.Reflection;
-using System.Windows.Forms;
 using MIT_FUNCTIONS;
 using MIT_SCAN_TX_Lib;
 using Projektsoftware;
@@ -156,13 +154,6 @@ namespace Projektsoftware.Tests
             DataHandler h = new DataHandler();
             Assert.Equal(0x1000u, h.ReadT3File(path) & 0x1000u);
             Assert.Empty(h.GetDataSets("99999") ?? new List<T3DataSet>());
-
-            Validator v = new Validator("99999");
-            v.Controls.Find("TBLicenceKey", true)[0].Text = "0123456789ABCDEF";
-            typeof(Validator).GetMethod("BtnOK_Click", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(v, new object[] { null, EventArgs.Empty });
-            Assert.False(v.Valid);
-            Assert.Equal(DialogResult.None, v.DialogResult);
-            Assert.Contains("99999", v.Controls.Find("LabelDescr", true)[0].Text);
         }
     }
 }

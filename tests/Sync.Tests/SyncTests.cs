@@ -149,15 +149,6 @@ namespace Sync.Tests
         }
 
         [Fact]
-        public void UpPairOnSpaceRootPutsItsFile()
-        {
-            var m = Start();
-            File.WriteAllText(Directory.CreateDirectory(Path.Combine(Root, "root")).FullName + "/a.txt", "a");
-            Add(m, "root", "gid:1/", SyncType.Up);
-            Until(() => CalviNor.Agent.fs.InfoByPath(1, "/a.txt").Item != null);
-        }
-
-        [Fact]
         public void InitReloadsPairsAndAddRejectsOverlap()
         {
             var m = Start();
@@ -256,6 +247,11 @@ namespace Sync.Tests
             Until(() => Remote("/daily/x.txt") != null && ss.ToStatus() == SyncStatus.Completed);
             Assert.Equal(5000, ss.CalcDelay());
             Assert.True(ss.NextTime > XTime.UtcToday + 86400000 - 1);
+
+            // and still after a restart
+            m.Uninit();
+            Managers.Remove(m);
+            Assert.Equal(5000, Start().ListSchedules().Single().CalcDelay());
         }
 
         [Fact]

@@ -2,6 +2,7 @@ using System;
 using System.Diagnostics;
 using System.IO;
 using System.Threading;
+using System.Threading.Tasks;
 using DesktopClient;
 using Nano.Json;
 using Nano.Xapi.Netdisk;
@@ -89,8 +90,9 @@ namespace Sync.Win.Service.Tests
 
         public void Dispose()
         {
-            if (Side != null && !Side.ServiceProcess.HasExited)
-                Side.Stop();
+            // a service that doesn't end within 30 s after exit is killed, so a failed test can't hang the run
+            if (Side != null && !Side.ServiceProcess.HasExited && !Task.Run(() => Side.Stop()).Wait(30000))
+                Side.ServiceProcess.Kill();
             try { Directory.Delete(Root, true); } catch (IOException) { }
         }
 

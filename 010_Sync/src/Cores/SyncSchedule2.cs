@@ -603,6 +603,8 @@ namespace Sync.Cores
                     delta = delta > 0 ? delta : 0;
                     return (int)(IDLE_MAX > delta ? delta : IDLE_MAX);
                 }
+                // Already ran today, also before a restart: waits for tomorrow.
+                return (int)IDLE_MAX;
             }
 
             // Any other schedule is due once NextTime has passed; until then it waits the full

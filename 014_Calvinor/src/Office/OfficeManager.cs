@@ -248,7 +248,7 @@ namespace Calvinor.Office
                 // open. Unknown suffixes throw and return false.
                 OfficeMonitor monitor = GetMonitor("", path);
                 bool ret = monitor.CheckFileIsOpen(path);
-                if (ret)
+                if (ret && !ListMonitor.Contains(monitor))
                 {
                     ListMonitor.Add(monitor);
                 }

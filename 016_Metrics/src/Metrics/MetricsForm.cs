@@ -453,10 +453,10 @@ namespace Metrics
             int lastSaveTypeReg = (int)Utils.GetInterfaceSetting("MetricsLastSaveType", 1);
             m_lastSaveType = lastSaveTypeReg;
 
-            // FilterIndex is 1-based over the three entries of the save filter. An out-of-range
+            // FilterIndex is 1-based over the two entries of the save filter. An out-of-range
             // stored value resets to 1, and m_lastSaveType is reset too so it is written back
             // valid.
-            if (lastSaveTypeReg >= 1 && lastSaveTypeReg <= 3)
+            if (lastSaveTypeReg >= 1 && lastSaveTypeReg <= 2)
                 saveFileDialog.FilterIndex = lastSaveTypeReg;
             else
             {
