@@ -1,4 +1,7 @@
 using System;
+using System.Diagnostics;
+using System.Linq;
+using System.Net.NetworkInformation;
 using System.Threading;
 using Nano.Ext.Error;
 using Nano.Json;
@@ -38,6 +41,11 @@ namespace Sync.Common.Tests
                 server.AddService(service);
             server.Init();
             server.Start(2);
+            // a TCP server binds on its own thread: wait until its port listens
+            var sw = Stopwatch.StartNew();
+            while (type == JstpType.Sockets && sw.ElapsedMilliseconds < 10000
+                && !IPGlobalProperties.GetIPGlobalProperties().GetActiveTcpListeners().Any(e => e.Port == int.Parse(name.Split(':')[1])))
+                Thread.Sleep(50);
             return server;
         }
 
