@@ -31,12 +31,7 @@ Public Class DataTests
                 Call New MySqlCommand(command, connection).ExecuteNonQuery()
             Next
         End Using
-        Run(Sub()
-                editor = New frmLabelEditor("903785446")
-                editor.MdiParent = Main
-                editor.Show()
-                editor.newLabel("Sheet Labels", "70x37")
-            End Sub)
+        Run(Sub() editor = NewEditor())
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -10,12 +10,7 @@ Public Class EditorTests
     Private editor As frmLabelEditor
 
     Public Sub New()
-        Run(Sub()
-                editor = New frmLabelEditor("903785446")
-                editor.MdiParent = Main
-                editor.Show()
-                editor.newLabel("Sheet Labels", "70x37")
-            End Sub)
+        Run(Sub() editor = NewEditor())
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

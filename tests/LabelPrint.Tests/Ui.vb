@@ -99,6 +99,17 @@ Public Module Ui
         Return New Utilities().ReadLanguagesWithNames(section)
     End Function
 
+    ''' <summary>
+    ''' The label editor as frmMain opens it behind the licence check, with a new 70x37 sheet label.
+    ''' </summary>
+    Public Function NewEditor() As frmLabelEditor
+        Dim editor As New frmLabelEditor("903785446")
+        editor.MdiParent = Main
+        editor.Show()
+        editor.newLabel("Sheet Labels", "70x37")
+        Return editor
+    End Function
+
     Public Function OpenChild(Of T As Form)() As T
         Return Main.MdiChildren.OfType(Of T)().FirstOrDefault()
     End Function

@@ -22,10 +22,7 @@ Public Class WizardTests
             book.SaveAs(workbook)
         End Using
         Run(Sub()
-                Dim editor As New frmLabelEditor("903785446")
-                editor.MdiParent = Main
-                editor.Show()
-                editor.newLabel("Sheet Labels", "70x37")
+                Dim editor As frmLabelEditor = NewEditor()
                 Answering(DialogResult.OK, Sub() editor.btnImport.PerformClick(), Sub(f)
                                                                                        CType(f, frmImportDialog).txtServer.Text = workbook
                                                                                        CType(f, frmImportDialog).btnOk.PerformClick()
