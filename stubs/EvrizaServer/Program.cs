@@ -49,8 +49,9 @@ namespace EvrizaServer
             else if (File.Exists(file))
             {
                 body = File.ReadAllBytes(file);
-                // the licence check: a 29-character reply would be a licence key, and this stand-in grants none
-                if (page == "3versionchk.php" && Encoding.UTF8.GetString(body).Trim().Length == 29) { body = Encoding.UTF8.GetBytes("Invalid"); }
+                // the licence check: a 29-character reply (read as PelroRen reads it, past a byte-order mark, and trimmed)
+                // would be a licence key, and this stand-in grants none
+                if (page == "3versionchk.php" && new StreamReader(new MemoryStream(body)).ReadToEnd().Trim().Length == 29) { body = Encoding.UTF8.GetBytes("Invalid"); }
             }
             byte[] head = Encoding.ASCII.GetBytes((body == null ? "HTTP/1.0 404 Not Found" : "HTTP/1.0 200 OK") + "\r\nContent-Length: " + (body ?? new byte[0]).Length + "\r\nConnection: close\r\n\r\n");
             stream.Write(head, 0, head.Length);

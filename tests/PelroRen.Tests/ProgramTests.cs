@@ -21,8 +21,13 @@ namespace PelroRen.Tests
 
         public ProgramTests()
         {
-            // the operating system's name, which SendStats reads and Mono's registry lacks
-            Registry.SetValue(@"HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion", "ProductName", "Debian GNU/Linux");
+            // the operating system's name, which SendStats reads and Mono's registry lacks; flushed, as Mono writes a
+            // key to disk only on a timer or at exit, and PelroRen.exe reads it from there
+            using (var key = Registry.LocalMachine.CreateSubKey(@"SOFTWARE\Microsoft\Windows NT\CurrentVersion"))
+            {
+                key.SetValue("ProductName", "Debian GNU/Linux");
+                key.Flush();
+            }
             site = Path.Combine(root, "site", "evriza.example");
             evriza = Path.Combine(root, "home", ".local", "share", "Evriza");
             Directory.CreateDirectory(Path.Combine(evriza, "Temp"));
