@@ -1,4 +1,4 @@
-// Stand-in for the Office applications' document engine: reads a document from its own file (an OOXML package, decrypted with its password, or plain text), writes it as PDF and prints it.
+// Stand-in for the Office applications' document engine: reads a document from its own file (an OOXML package, decrypted with its password, a PDF's text or plain text), writes it as PDF and prints it.
 using OpenMcdf;
 using PdfSharp.Drawing;
 using PdfSharp.Fonts;
@@ -16,6 +16,7 @@ using System.Security.Cryptography;
 using System.Text;
 using System.Text.RegularExpressions;
 using System.Xml.Linq;
+using UglyToad.PdfPig.DocumentLayoutAnalysis.TextExtractor;
 
 namespace NetOffice
 {
@@ -27,7 +28,7 @@ namespace NetOffice
     {
         public List<List<string>> Pages = new List<List<string>>();
         public List<string> SheetNames = new List<string>();
-        public int PageCount;
+        public const float LineHeight = 14;
         public float PageWidth = 595, PageHeight = 842, TopMargin = 72, BottomMargin = 72, LeftMargin = 72, RightMargin = 72;
 
         public OfficePackage(string path, object password)
@@ -38,7 +39,15 @@ namespace NetOffice
             {
                 data = Decrypt(data, password as string);
             }
-            if (data.Length < 2 || data[0] != 'P' || data[1] != 'K')
+            if (Encoding.ASCII.GetString(data, 0, Math.Min(5, data.Length)) == "%PDF-")
+            {
+                // A PDF, as Word opens one: the text of each of its pages (PdfPig).
+                using (var pdf = UglyToad.PdfPig.PdfDocument.Open(data))
+                {
+                    Pages.AddRange(pdf.GetPages().Select(page => ContentOrderTextExtractor.GetText(page).Replace("\r", "").Split('\n').ToList()));
+                }
+            }
+            else if (data.Length < 2 || data[0] != 'P' || data[1] != 'K')
             {
                 // Plain text, 50 lines a page.
                 string[] lines = Encoding.UTF8.GetString(data).Replace("\r", "").Split('\n');
@@ -58,7 +67,6 @@ namespace NetOffice
                 }
             }
             if (Pages.Count == 0) Pages.Add(new List<string>());
-            if (PageCount == 0) PageCount = Pages.Count;
         }
 
         static XElement Xml(ZipArchive zip, string name)
@@ -80,8 +88,8 @@ namespace NetOffice
         }
 
         /// <summary>
-        /// Paragraphs, split into pages at page breaks; the page count is the one the document
-        /// stores, and the page size and margins come from its section properties (twips).
+        /// Paragraphs, split into pages at page breaks; the page size and margins come from its
+        /// section properties (twips).
         /// </summary>
         void ReadDocument(ZipArchive zip)
         {
@@ -96,9 +104,6 @@ namespace NetOffice
                     Pages.Add(page);
                 }
             }
-            XElement app = Xml(zip, "docProps/app.xml");
-            XElement pages = app == null ? null : All(app, "Pages").FirstOrDefault();
-            PageCount = pages == null ? Pages.Count : int.Parse(pages.Value);
             XElement doc = Xml(zip, "word/document.xml");
             XElement size = All(doc, "pgSz").LastOrDefault(), margin = All(doc, "pgMar").LastOrDefault();
             PageWidth = Attr(size, "w", PageWidth * 20) / 20;
@@ -246,8 +251,19 @@ namespace NetOffice
         }
 
         /// <summary>
-        /// Writes each page's lines as a PDF page of the document's size, continuing on a new
-        /// page when the lines overflow.
+        /// The sheets the pages take with the current page setup: each page's lines, cut after
+        /// as many lines as fit between the margins. Counting, saving and printing all use them.
+        /// </summary>
+        public List<List<string>> Sheets()
+        {
+            int fit = Math.Max(1, (int)((PageHeight - TopMargin - BottomMargin) / LineHeight));
+            return Pages.SelectMany(lines => Enumerable.Range(0, Math.Max(1, (lines.Count + fit - 1) / fit)).Select(i => lines.Skip(i * fit).Take(fit).ToList())).ToList();
+        }
+
+        public int PageCount { get { return Sheets().Count; } }
+
+        /// <summary>
+        /// Writes each sheet's lines as a PDF page of the document's size.
         /// </summary>
         public void SavePdf(string path)
         {
@@ -257,30 +273,25 @@ namespace NetOffice
             }
             var pdf = new PdfDocument();
             var font = new XFont("Arial", 10);
-            foreach (List<string> lines in Pages)
+            foreach (List<string> lines in Sheets())
             {
-                double y = PageHeight;
-                XGraphics g = null;
-                foreach (string line in lines.DefaultIfEmpty(""))
+                PdfPage page = pdf.AddPage();
+                page.Width = XUnit.FromPoint(PageWidth);
+                page.Height = XUnit.FromPoint(PageHeight);
+                using (XGraphics g = XGraphics.FromPdfPage(page))
                 {
-                    if (y + 14 > PageHeight - BottomMargin)
+                    double y = TopMargin;
+                    foreach (string line in lines)
                     {
-                        g?.Dispose();
-                        PdfPage page = pdf.AddPage();
-                        page.Width = XUnit.FromPoint(PageWidth);
-                        page.Height = XUnit.FromPoint(PageHeight);
-                        g = XGraphics.FromPdfPage(page);
-                        y = TopMargin;
+                        g.DrawString(line, font, XBrushes.Black, LeftMargin, y += LineHeight);
                     }
-                    g.DrawString(line, font, XBrushes.Black, LeftMargin, y += 14);
                 }
-                g.Dispose();
             }
             pdf.Save(path);
         }
 
         /// <summary>
-        /// Prints the pages (those in only, when given) to the named printer, or to the file
+        /// Prints the sheets (those in only, when given) to the named printer, or to the file
         /// toFile; sizes in points become hundredths of an inch.
         /// </summary>
         public void Print(string printer, int copies, bool collate, ICollection<int> only, string toFile, bool color)
@@ -294,16 +305,19 @@ namespace NetOffice
             doc.DefaultPageSettings.Color = color;
             doc.DefaultPageSettings.PaperSize = new PaperSize("Custom", (int)(PageWidth * 100 / 72), (int)(PageHeight * 100 / 72));
             doc.DefaultPageSettings.Margins = new Margins((int)(LeftMargin * 100 / 72), (int)(RightMargin * 100 / 72), (int)(TopMargin * 100 / 72), (int)(BottomMargin * 100 / 72));
-            var queue = new Queue<List<string>>(Pages.Where((p, i) => only == null || only.Contains(i + 1)));
+            var queue = new Queue<List<string>>(Sheets().Where((p, i) => only == null || only.Contains(i + 1)));
             using (var font = new Font(FontFamily.GenericSansSerif, 10))
             {
                 doc.PrintPage += (sender, e) =>
                 {
-                    float y = e.MarginBounds.Top;
+                    // Laid out in points as in SavePdf: Mono's printing drops text drawn in
+                    // hundredths of an inch low on the page.
+                    e.Graphics.PageUnit = GraphicsUnit.Point;
+                    float y = TopMargin;
                     foreach (string line in queue.Dequeue())
                     {
-                        e.Graphics.DrawString(line, font, Brushes.Black, e.MarginBounds.Left, y);
-                        y += font.GetHeight(e.Graphics);
+                        e.Graphics.DrawString(line, font, Brushes.Black, LeftMargin, y);
+                        y += LineHeight;
                     }
                     e.HasMorePages = queue.Count > 0;
                 };

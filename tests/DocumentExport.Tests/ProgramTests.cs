@@ -2,6 +2,8 @@ using System.Collections.Generic;
 using System.Diagnostics;
 using System.Drawing.Printing;
 using System.IO;
+using System.Linq;
+using System.Text.RegularExpressions;
 using Resources;
 using Xunit;
 using static DocumentExport.Tests.Samples;
@@ -14,15 +16,16 @@ namespace DocumentExport.Tests
 
         /// <summary>
         /// A Word print config for the installed printer: all pages, one copy, the document's own
-        /// orientation, size and margins; to a file when outfile is given.
+        /// orientation, size and margins; to a file when outfile is given. The document is Docx()
+        /// unless given.
         /// </summary>
-        static string WordConfig(string printer, string range, string outfile)
+        static string WordConfig(string printer, string range, string outfile, string document = null)
         {
             return Config("word.ini", new Dictionary<string, string>
             {
                 [StringTable.LookupText56()] = printer,
                 [StringTable.LookupText57()] = StringTable.LookupText58(),
-                [StringTable.LookupText16()] = Docx(),
+                [StringTable.LookupText16()] = document ?? Docx(),
                 [StringTable.LookupText20()] = outfile,
                 [StringTable.LookupText21()] = outfile == null ? StringTable.LookupText54() : StringTable.LookupText22()
             }, new Dictionary<string, string>
@@ -105,6 +108,18 @@ namespace DocumentExport.Tests
         }
 
         [Fact]
+        public void PrintsALongDocumentOnTheCountedPages()
+        {
+            string document = Paragraphs(150);
+            int pages = int.Parse(Run("--page", "-i", document));
+            string[] before = Pdfs();
+            Assert.Equal(Result(ConversionResult.Success), Run("--print", "-c", WordConfig(Printer, null, null, document), "-k", Token(0)));
+            string text = Landed(before, "pdftotext", "{0} -", t => t.StartsWith("Paragraph 0\n"));
+            Assert.Equal(Enumerable.Range(0, 150).Select(i => "Paragraph " + i), text.Split('\n', '\f').Where(line => line != ""));
+            Assert.Equal(pages, text.Split('\f').Length - 1);
+        }
+
+        [Fact]
         public void RefusesAPageRangeBeyondTheDocument()
         {
             Assert.Equal(Result(ConversionResult.PageLimitExceeded), Run("--print", "-c", WordConfig(Printer, "2-4", null), "-k", Token(0)));
@@ -130,19 +145,39 @@ namespace DocumentExport.Tests
                 [StringTable.LookupText71()] = "1",
                 [StringTable.LookupText72()] = "1"
             });
+            string[] before = Pdfs();
             Assert.Equal(Result(ConversionResult.Success), Run("--print", "-c", config, "-k", Token(0)));
+            Assert.Matches(@"image\s+60\s+40\s", Landed(before, "pdfimages", "-list {0}", list => Regex.IsMatch(list, @"image\s+60\s+40\s")));
         }
 
-        [Fact]
-        public void PrintsATextFile()
+        /// <summary>
+        /// Prints a text file, or a PDF file's text, through Word and returns the text that lands.
+        /// </summary>
+        static string PrintText(string file, string firstLine)
         {
             string config = Config("text.ini", new Dictionary<string, string>
             {
                 [StringTable.LookupText56()] = Printer,
                 [StringTable.LookupText57()] = StringTable.LookupText62(),
-                [StringTable.LookupText16()] = Txt()
+                [StringTable.LookupText16()] = file
             }, new Dictionary<string, string> { [StringTable.LookupText24()] = "1" });
+            string[] before = Pdfs();
             Assert.Equal(Result(ConversionResult.Success), Run("--print", "-c", config, "-k", Token(0)));
+            return Landed(before, "pdftotext", "{0} -", text => text.StartsWith(firstLine));
+        }
+
+        [Fact]
+        public void PrintsATextFile()
+        {
+            Assert.StartsWith("line one\nline two\n", PrintText(Txt(), "line one"));
+        }
+
+        [Fact]
+        public void PrintsThePagesOfAPdfFile()
+        {
+            string pdf = Docx() + ".pdf";
+            Run("--2pdf", "-i", Docx(), "-o", pdf);
+            Assert.Equal(new[] { "First page", "Second page", "Third page" }, PrintText(pdf, "First page").Split('\f').Select(page => page.Trim()).Where(page => page != ""));
         }
 
         [Fact]

@@ -7,6 +7,7 @@ using System.IO.Compression;
 using System.Linq;
 using System.Security.Cryptography;
 using System.Text;
+using System.Threading;
 using OpenMcdf;
 using Resources;
 
@@ -55,6 +56,39 @@ namespace DocumentExport.Tests
             return Convert.ToBase64String(BitConverter.GetBytes((uint)(Environment.TickCount - ageMs) ^ 2047u));
         }
 
+        /// <summary>
+        /// The PDFs in the PDF queue's folder: cups-pdf writes to ~/PDF of the printing user, the
+        /// home that /etc/passwd names.
+        /// </summary>
+        public static string[] Pdfs()
+        {
+            string folder = File.ReadAllLines("/etc/passwd").First(line => line.StartsWith(Environment.UserName + ":")).Split(':')[5] + "/PDF";
+            return Directory.Exists(folder) ? Directory.GetFiles(folder, "*.pdf") : new string[0];
+        }
+
+        /// <summary>
+        /// Waits up to 30 s for a PDF landed since before whose reading by a poppler tool (args with
+        /// the file for {0}) passes found, and returns that reading; "" when none lands. Other jobs
+        /// may land in the folder meanwhile.
+        /// </summary>
+        public static string Landed(string[] before, string tool, string args, Func<string, bool> found)
+        {
+            for (int i = 0; i < 60; i++, Thread.Sleep(500))
+            {
+                foreach (string pdf in Pdfs().Except(before))
+                {
+                    var start = new ProcessStartInfo(tool, string.Format(args, "\"" + pdf + "\"")) { UseShellExecute = false, RedirectStandardOutput = true, RedirectStandardError = true };
+                    using (Process p = Process.Start(start))
+                    {
+                        string output = p.StandardOutput.ReadToEnd();
+                        p.WaitForExit();
+                        if (found(output)) return output;
+                    }
+                }
+            }
+            return "";
+        }
+
         static string Zip(string name, Dictionary<string, string> entries)
         {
             string path = Path.Combine(Dir, name);
@@ -77,6 +111,15 @@ namespace DocumentExport.Tests
             return Zip("doc.docx", new Dictionary<string, string> { ["word/document.xml"] = "<w:document " + W + "><w:body>"
                 + "<w:p><w:r><w:t>First page</w:t><w:br w:type=\"page\"/></w:r></w:p><w:p><w:r><w:t>Second page</w:t><w:br w:type=\"page\"/></w:r></w:p>"
                 + "<w:p><w:r><w:t>Third page</w:t></w:r></w:p><w:sectPr><w:pgSz w:w=\"11906\" w:h=\"16838\"/></w:sectPr></w:body></w:document>" });
+        }
+
+        /// <summary>
+        /// Paragraphs "Paragraph 0" to "Paragraph count-1", with no page break.
+        /// </summary>
+        public static string Paragraphs(int count)
+        {
+            return Zip("long.docx", new Dictionary<string, string> { ["word/document.xml"] = "<w:document " + W + "><w:body>"
+                + string.Concat(Enumerable.Range(0, count).Select(i => "<w:p><w:r><w:t>Paragraph " + i + "</w:t></w:r></w:p>")) + "</w:body></w:document>" });
         }
 
         public static string Pptx()
@@ -119,7 +162,11 @@ namespace DocumentExport.Tests
         public static string Png()
         {
             string path = Path.Combine(Dir, "image.png");
-            using (var image = new Bitmap(60, 40)) image.Save(path);
+            using (var image = new Bitmap(60, 40))
+            {
+                using (Graphics g = Graphics.FromImage(image)) g.Clear(Color.Red);
+                image.Save(path);
+            }
             return path;
         }
 

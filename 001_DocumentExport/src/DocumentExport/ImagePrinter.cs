@@ -202,16 +202,19 @@ namespace DocumentExport
 
                 float maxWidth = 0;
                 float maxHeight = 0;
+                // Mono's printing reports an empty clip, and the page's bounds unturned in landscape.
+                System.Drawing.RectangleF clip = ev.Graphics.VisibleClipBounds;
+                if (clip.IsEmpty) clip = ev.PageSettings.Landscape ? new System.Drawing.RectangleF(0, 0, ev.PageBounds.Height, ev.PageBounds.Width) : ev.PageBounds;
 
                 if (margin.GetScaleMode() == CopyMode.None)//none
                 {
-                     maxWidth = ev.Graphics.VisibleClipBounds.Width;
-                     maxHeight = ev.Graphics.VisibleClipBounds.Height;
+                     maxWidth = clip.Width;
+                     maxHeight = clip.Height;
                 }
                 else
                 {
-                    maxWidth = ev.Graphics.VisibleClipBounds.Width - 2 * margin.GetOffsetX();
-                    maxHeight = ev.Graphics.VisibleClipBounds.Height - 2 * margin.GetOffsetY();
+                    maxWidth = clip.Width - 2 * margin.GetOffsetX();
+                    maxHeight = clip.Height - 2 * margin.GetOffsetY();
 
                     rectDest.X = margin.GetOffsetX();
                     rectDest.Y = margin.GetOffsetY();
