@@ -211,11 +211,13 @@ Public Class Utilities
     End Function
 
     ''' <summary>
-    ''' A barcode from its tag "type|rot|barcode|content", sized to width and heigth.
+    ''' A barcode from its tag "type|rot|barcode|content", drawn at width and heigth (turned a
+    ''' quarter: at heigth and width), so no bar is lost to scaling.
     ''' </summary>
     Public Function sizeBarCode(ByVal tag As String, ByVal width As Integer, ByVal heigth As Integer) As Bitmap
         Dim parts() As String = tag.Split("|")
-        Return resize(makeBarcode(parts(3), CType(parts(0), TYPE), parts(1)), width, heigth)
+        Dim quarter As Boolean = {"90", "270", "Right", "Left"}.Contains(parts(1))
+        Return resize(turnBitmap(New Barcode().Encode(CType(parts(0), TYPE), parts(3), If(quarter, heigth, width), If(quarter, width, heigth)), parts(1)), width, heigth)
     End Function
 
     ''' <summary>

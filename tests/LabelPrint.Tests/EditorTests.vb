@@ -251,7 +251,7 @@ Public Class EditorTests
         Try
             Run(Sub()
                     AddText(New Point(38, 19))
-                    AddBarcode("CODE128", "ABC-123")
+                    AddBarcode("CODE128", "LP-2024-0042")
                     Answering(DialogResult.OK, Sub() editor.btnDrawLine.PerformClick(), Sub(f) CType(f, LineDialog).btnOk.PerformClick())
                     editor.btnVerticalFolding.PerformClick()
                     Invoke("save", Documents & "\labels\EditorTest.lp")
@@ -263,6 +263,7 @@ Public Class EditorTests
                     editor.Dispose()
                     editor = loaded
                     Assert.Equal(before, Objects().Select(describe))
+                    Assert.Equal("LP-2024-0042", New ZXing.BarcodeReader().Decode(CType(Objects().OfType(Of PictureBox)().Single().Image, Bitmap))?.Text)
                     Assert.Equal(2, editor.pnlLabel.Controls.Cast(Of Control)().Count(Function(c) c.Name Like "vertical#"))
                     Assert.Equal(New Size(265, 140), editor.pnlLabel.Size)
                 End Sub)
