@@ -489,7 +489,6 @@ Public Class frmWizardSt4
                             rw = True
                         End If
                         ctrl.image = standaardLabel.Image
-                        standaardLabel.Dispose()
                     End If
 
                     pictureCntr += 1
@@ -497,6 +496,8 @@ Public Class frmWizardSt4
                 End If
             End If
         Next
+        ' Mono's PictureBox lets go of its image when disposed, so the label is shared first.
+        standaardLabel.Dispose()
 
         ' Saves the current page before moving on. If it is the last stored page, a new one is
         ' appended; otherwise the next existing page is opened.
@@ -683,7 +684,8 @@ Public Class frmWizardSt4
                 posX = s.MilimetersToPixels(posX, 100) - e.PageSettings.PrintableArea.X + xAsDelta
                 posY = s.MilimetersToPixels(posY, 100) - e.PageSettings.PrintableArea.Y - yAsDelta
 
-                e.Graphics.DrawImage(ctrl.Image, posX, posY)
+                ' At the image's own resolution, as GDI+ draws it; libgdiplus would take a pixel a unit.
+                e.Graphics.DrawImage(ctrl.Image, posX, posY, ctrl.Image.Width * 100.0F / ctrl.Image.HorizontalResolution, ctrl.Image.Height * 100.0F / ctrl.Image.VerticalResolution)
                 labelCounter += 1
             End If
         Next

@@ -114,10 +114,21 @@ Public Class WizardTests
     ''' <summary>
     ''' The PDFs that CUPS-PDF has written into ~/PDF (the home /etc/passwd gives the user, whatever HOME says).
     ''' </summary>
+    Private Shared Function Pdfs() As String()
+        Dim folder As String = (From line In File.ReadAllLines("/etc/passwd") Where line.StartsWith(Environment.UserName & ":")).First().Split(":"c)(5) & "/PDF"
+        Return If(Directory.Exists(folder), Directory.GetFiles(folder, "*.pdf"), {})
+    End Function
+
     Private Shared Function PdfCount() As Integer
-        Dim home As String = (From line In File.ReadAllLines("/etc/passwd") Where line.StartsWith(Environment.UserName & ":")).First().Split(":"c)(5)
-        Dim folder As String = home & "/PDF"
-        Return If(Directory.Exists(folder), Directory.GetFiles(folder, "*.pdf").Length, 0)
+        Return Pdfs().Length
+    End Function
+
+    Private Shared Function Tool(ByVal name As String, ByVal arguments As String) As String
+        Using p As Process = Process.Start(New ProcessStartInfo(name, arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim output As String = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return output
+        End Using
     End Function
 
     Private Shared Function PrintedPdf(ByVal before As Integer) As Boolean
@@ -149,6 +160,71 @@ Public Class WizardTests
                 document.Print()
             End Sub)
         Assert.True(PrintedPdf(before))
+    End Sub
+
+    ''' <summary>
+    ''' A label with a text and a barcode, made in the editor, handed on by its Print, and three of
+    ''' it put on the sheet by a click on the first place; the print behind the activation check
+    ''' lands them in the PDF. The labels are printed as pictures, so pdftotext finds no text:
+    ''' the page is rendered (pdftoppm), its text read by tesseract and its barcodes by ZXing.
+    ''' </summary>
+    <Theory>
+    <InlineData("70x37")>
+    <InlineData("105x74")>
+    Public Sub ThreeLabelsWithTextAndBarcodeLandInThePdf(ByVal size As String)
+        Dim st4 As frmWizardSt4 = Nothing
+        Dim editor As frmLabelEditor = Nothing
+        Run(Sub()
+                editor = NewEditor()
+                editor.newLabel("Sheet Labels", size)
+                Answering(DialogResult.OK, Sub() editor.btnAddBarcode.PerformClick(), Sub(f)
+                                                                                         CType(f, frmBarcodeGenerator).cboType.SelectedItem = "CODE128"
+                                                                                         CType(f, frmBarcodeGenerator).txtContent.Text = "LP-2024-0042"
+                                                                                         CType(f, frmBarcodeGenerator).btnOk.PerformClick()
+                                                                                     End Sub)
+                Dim barcode As PictureBox = editor.pnlLabel.Controls.OfType(Of PictureBox)().Single(Function(p) CStr(p.Tag).Contains("|barcode|"))
+                editor.GetType().GetMethod("addOrRemoveObjectToSelection", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(editor, {barcode})
+                editor.txtWidth.Text = "60"
+                editor.resizeWidthOfSelectedControls()
+                Answering(DialogResult.OK, Sub() editor.btnText.PerformClick())
+                Handle(editor, "pnlLabel_MouseDown", New MouseEventArgs(MouseButtons.Left, 1, 20, 110, 0))
+                Dim text As TurnableLabel = editor.pnlLabel.Controls.OfType(Of TurnableLabel)().Single()
+                Answering(DialogResult.OK, Sub() editor.GetType().GetMethod("label_DoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(editor, {text, EventArgs.Empty}),
+                          Sub(f) f.Controls.OfType(Of TextBox)().Single().Text = "SHELF")
+                editor.GetType().GetMethod("save", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(editor, {label})
+                editor.btnPrint.PerformClick()
+                st4 = OpenChild(Of frmWizardSt4)()
+            End Sub)
+        Answering(DialogResult.OK, Sub() GetType(frmWizardSt4).GetMethod("labelMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(st4, {st4.pnlPage.Controls("Picture_0"), EventArgs.Empty}),
+                  Sub(f) f.Controls.OfType(Of TextBox)().Single().Text = "3")
+        Dim before As String() = Pdfs()
+        Dim places As List(Of Rectangle) = Nothing
+        Run(Sub()
+                ' The places filled on the 40 dpi sheet, at the 300 dpi that the page is rendered at.
+                places = st4.pnlPage.Controls.OfType(Of PictureBox)().Where(Function(p) p.Image IsNot Nothing).Select(Function(p) New Rectangle(p.Left * 15 \ 2, p.Top * 15 \ 2, p.Width * 15 \ 2, p.Height * 15 \ 2)).ToList()
+                Assert.Equal(3, places.Count)
+                Dim document As Printing.PrintDocument = GetType(frmWizardSt4).GetField("_printDoc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(st4)
+                document.PrinterSettings.PrinterName = "PDF"
+                document.Print()
+                editor.Dispose()
+            End Sub)
+        ' Other prints may land in the folder too: this one is the new PDF with three pictures.
+        Dim pdf As String = Nothing
+        For i As Integer = 1 To 60
+            pdf = Pdfs().Except(before).FirstOrDefault(Function(f) Tool("pdfimages", "-list " & f).Split(ControlChars.Lf).Count(Function(l) l.Contains(" image ")) = 3)
+            If pdf IsNot Nothing Then Exit For
+            Threading.Thread.Sleep(500)
+        Next
+        Assert.NotNull(pdf)
+        Dim page As String = Path.GetTempFileName()
+        Tool("pdftoppm", "-r 300 -png -singlefile " & pdf & " " & page)
+        Assert.Equal(3, Text.RegularExpressions.Regex.Matches(Tool("tesseract", page & ".png -"), "SHELF").Count)
+        Using sheet As New Bitmap(page & ".png")
+            Dim reader As New ZXing.BarcodeReader
+            Assert.Equal({"LP-2024-0042", "LP-2024-0042", "LP-2024-0042"}, places.Select(Function(r) reader.Decode(sheet.Clone(Rectangle.Intersect(r, New Rectangle(Point.Empty, sheet.Size)), sheet.PixelFormat))?.Text))
+        End Using
+        File.Delete(page)
+        File.Delete(page & ".png")
     End Sub
 
     <Fact>
