@@ -167,8 +167,14 @@ namespace Nano.Xapi.Netdisk.Protocal
             }
             var hash = SHA1.Create().ComputeHash(buffer);
             if (!hash.SequenceEqual(sha1)) return new NdUploadPartResponse { Stat = "LERR_UPLOAD_UFA_PART_CHANGED", Message = uploadId + "." + index };
-            Directory.CreateDirectory(Path.GetDirectoryName(rsp.CommitId));
-            File.WriteAllBytes(rsp.CommitId, buffer);
+            // written under a name of its own and put in place under the disk's lock: a part is whole or not there
+            var part = rsp.CommitId + "." + Guid.NewGuid().ToString("N");
+            Directory.CreateDirectory(Path.GetDirectoryName(part));
+            File.WriteAllBytes(part, buffer);
+            XDisk.Run(addr, x => {
+                if (File.Exists(rsp.CommitId)) File.Delete(part); else File.Move(part, rsp.CommitId);
+                return new NdResponse();
+            });
             return new NdUploadPartResponse { CommitId = ToHex(hash) };
         }
 

@@ -29,28 +29,46 @@ namespace Nano.Xapi
 
         /// <summary>
         /// Loads the disk under root, runs op and saves the disk; a failure of op is its reply's
-        /// Stat and leaves the disk as it was.
+        /// Stat and leaves the disk as it was. One run at a time: the lock holds off this process's
+        /// threads, a lock on disk.lock the other processes.
         /// </summary>
         public static T Run<T>(string root, Func<XDisk, T> op) where T : NdResponse, new()
         {
             lock (Lock)
             {
-                var file = Path.Combine(root, "disk.json");
-                var disk = File.Exists(file) ? JsonConvert.DeserializeObject<XDisk>(File.ReadAllText(file)) : new XDisk();
-                disk.Root = root;
-                try
+                Directory.CreateDirectory(root);
+                using (var held = new FileStream(Path.Combine(root, "disk.lock"), FileMode.OpenOrCreate, FileAccess.ReadWrite, FileShare.ReadWrite))
                 {
-                    var rsp = op(disk);
-                    Directory.CreateDirectory(root);
-                    // written beside and renamed over, so another process never reads it half-written
-                    File.WriteAllText(file + ".new", JsonConvert.SerializeObject(disk));
-                    if (File.Exists(file)) File.Replace(file + ".new", file, null); else File.Move(file + ".new", file);
-                    return rsp;
+                    while (!TryLock(held)) System.Threading.Thread.Sleep(10);
+                    var file = Path.Combine(root, "disk.json");
+                    var disk = File.Exists(file) ? JsonConvert.DeserializeObject<XDisk>(File.ReadAllText(file)) : new XDisk();
+                    disk.Root = root;
+                    try
+                    {
+                        var rsp = op(disk);
+                        // written beside and renamed over, so another process never reads it half-written
+                        File.WriteAllText(file + ".new", JsonConvert.SerializeObject(disk));
+                        if (File.Exists(file)) File.Replace(file + ".new", file, null); else File.Move(file + ".new", file);
+                        return rsp;
+                    }
+                    catch (Failure e)
+                    {
+                        return new T { Stat = e.Stat, Message = e.Message };
+                    }
                 }
-                catch (Failure e)
-                {
-                    return new T { Stat = e.Stat, Message = e.Message };
-                }
+            }
+        }
+
+        static bool TryLock(FileStream fs)
+        {
+            try
+            {
+                fs.Lock(0, 1);
+                return true;
+            }
+            catch (IOException)
+            {
+                return false;
             }
         }
 

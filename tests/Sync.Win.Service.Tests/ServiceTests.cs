@@ -1,6 +1,7 @@
 using System;
 using System.Diagnostics;
 using System.IO;
+using System.Linq;
 using System.Threading;
 using System.Threading.Tasks;
 using DesktopClient;
@@ -109,6 +110,30 @@ namespace Sync.Win.Service.Tests
             Assert.Equal(0, Side.Stop());
             Assert.True(Side.Destroyed.WaitOne(0));
             Assert.True(Directory.Exists(Path.Combine(Root, "svc", "log")));
+        }
+
+        [Fact]
+        public void TheDiskKeepsEveryChangeOfTwoProcesses()
+        {
+            Start();
+            // two pairs of the service upload the same contents while this process makes folders
+            foreach (var dir in new[] { "one", "two" })
+            {
+                for (int i = 0; i < 12; i++)
+                    Local(dir, i + ".txt", "same " + i);
+                CalviNor.Agent.fs.MkdirByPath(0, "/" + dir);
+                Assert.Equal("OK", Stat(Add(dir, "/" + dir, "Up", "RealTime")));
+            }
+            int made = 0;
+            Until(() =>
+            {
+                CalviNor.Agent.fs.MkdirByPath(0, "/made/" + made++);
+                return Enumerable.Range(0, 12).All(i => Remote("/one/" + i + ".txt") && Remote("/two/" + i + ".txt"));
+            });
+            for (int i = 0; i < made; i++)
+                Assert.True(Remote("/made/" + i), "/made/" + i);
+            lock (Side.Pops)
+                Assert.Empty(Side.Pops);
         }
 
         [Fact]
