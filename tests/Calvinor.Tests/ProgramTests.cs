@@ -149,6 +149,12 @@ namespace Calvinor.Tests
         }
 
         [Fact]
+        public void MissingTextFileIsRefused()
+        {
+            Assert.False((bool)Open("9", Path.Combine(Dir, "missing.txt"))["stat"]);
+        }
+
+        [Fact]
         public void DocumentAlreadyOpenIsFoundAndWatched()
         {
             string path = Sample("open.docx");

@@ -1,6 +1,7 @@
 using Nano.Ext.Logs;
 using System;
 using System.Diagnostics;
+using System.IO;
 
 namespace Calvinor.Office
 {
@@ -56,6 +57,9 @@ namespace Calvinor.Office
         {
             try
             {
+                // as the Office applications do, a missing file is refused
+                if (!File.Exists(path))
+                    throw new FileNotFoundException(path);
                 Viewer = Process.Start(new ProcessStartInfo(VIEWER, string.Format(VIEWER_ARGS, path)) { UseShellExecute = false });
                 Path = path;
                 return true;
