@@ -1,5 +1,7 @@
-// Stand-in for NetOffice.Tools' add-in base: the attributes an add-in class carries, and the connection events it handles, raised as the Office application calls IDTExtensibility2.
+// Stand-in for NetOffice.Tools' add-in base: the attributes an add-in class carries, its registration as an Office add-in, and the connection events it handles, raised as the Office application calls IDTExtensibility2.
 using System;
+using System.Runtime.InteropServices;
+using Microsoft.Win32;
 using NetOffice.OfficeApi;
 
 namespace NetOffice.Tools
@@ -59,6 +61,45 @@ namespace NetOffice.Tools
         public event OnConnectionEventHandler OnConnection;
         public event OnDisconnectionEventHandler OnDisconnection;
         public event OnStartupCompleteEventHandler OnStartupComplete;
+
+        /// <summary>
+        /// As regasm calls it: the application's add-in key for the class's ProgId, under the hive
+        /// its RegistryLocation names, with the LoadBehavior, name and description of its COMAddin.
+        /// </summary>
+        [ComRegisterFunction]
+        public static void RegisterFunction(Type type)
+        {
+            var addin = (COMAddinAttribute)Attribute.GetCustomAttribute(type, typeof(COMAddinAttribute));
+            using (RegistryKey key = Hive(type).CreateSubKey(AddinKey(type)))
+            {
+                key.SetValue("LoadBehavior", addin.LoadBehavior);
+                key.SetValue("FriendlyName", addin.Name);
+                key.SetValue("Description", addin.Description);
+            }
+        }
+
+        [ComUnregisterFunction]
+        public static void UnregisterFunction(Type type)
+        {
+            Hive(type).DeleteSubKey(AddinKey(type), false);
+        }
+
+        static RegistryKey Hive(Type type)
+        {
+            var location = (RegistryLocationAttribute)Attribute.GetCustomAttribute(type, typeof(RegistryLocationAttribute));
+            return location.Value == RegistrySaveLocation.LocalMachine ? Registry.LocalMachine : Registry.CurrentUser;
+        }
+
+        /// <summary>
+        /// Office's key of the add-in, Software\Microsoft\Office\APPLICATION\Addins\PROGID, the application
+        /// being the one whose COMAddin (NetOffice.APPLICATIONApi.Tools) the class derives from.
+        /// </summary>
+        static string AddinKey(Type type)
+        {
+            var app = type;
+            while (app.BaseType != typeof(COMAddinBase)) app = app.BaseType;
+            return @"Software\Microsoft\Office\" + app.Namespace.Split('.')[1].Replace("Api", "") + @"\Addins\" + Marshal.GenerateProgIdForType(type);
+        }
 
         void IDTExtensibility2.OnConnection(object Application, ext_ConnectMode ConnectMode, object AddInInst, ref Array custom)
         {

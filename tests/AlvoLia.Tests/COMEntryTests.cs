@@ -4,6 +4,7 @@ using System.IO;
 using AlvoLia;
 using CalvinorPPTPlugin_x64.Tests;
 using ClosedXML.Excel;
+using Microsoft.Win32;
 using NetOffice.ExcelApi;
 using NetOffice.OfficeApi;
 using NetOffice.Tools;
@@ -62,6 +63,14 @@ namespace AlvoLia.Tests
             ((IDTExtensibility2)addin).OnDisconnection(ext_DisconnectMode.ext_dm_HostShutdown, ref custom);
             if (client != null && !client.HasExited)
                 client.Kill();
+        }
+
+        [Fact]
+        public void RegisterWritesAndUnregisterRemovesExcelsAddinKey()
+        {
+            const string key = @"Software\Microsoft\Office\Excel\Addins\AlvoLia";
+            Assert.Equal(new object[] { 3, "", "" }, Client.Host("/register", typeof(COMEntry), Registry.CurrentUser, key));
+            Assert.Null(Client.Host("/unregister", typeof(COMEntry), Registry.CurrentUser, key));
         }
 
         [Fact]

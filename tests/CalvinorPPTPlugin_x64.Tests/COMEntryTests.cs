@@ -3,6 +3,7 @@ using System.Diagnostics;
 using System.IO;
 using System.Threading;
 using CalvinorPPTPlugin_x64;
+using Microsoft.Win32;
 using NetOffice.OfficeApi;
 using NetOffice.OfficeApi.Enums;
 using NetOffice.PowerPointApi;
@@ -57,6 +58,14 @@ namespace CalvinorPPTPlugin_x64.Tests
             ((IDTExtensibility2)addin).OnDisconnection(ext_DisconnectMode.ext_dm_HostShutdown, ref custom);
             if (client != null && !client.HasExited)
                 client.Kill();
+        }
+
+        [Fact]
+        public void RegisterWritesAndUnregisterRemovesPowerPointsAddinKey()
+        {
+            const string key = @"Software\Microsoft\Office\PowerPoint\Addins\CalvinorPPTPlugin_x64";
+            Assert.Equal(new object[] { 3, "", "" }, Client.Host("/register", typeof(COMEntry), Registry.LocalMachine, key));
+            Assert.Null(Client.Host("/unregister", typeof(COMEntry), Registry.LocalMachine, key));
         }
 
         [Fact]

@@ -1,6 +1,7 @@
 using System;
 using System.Diagnostics;
 using System.IO;
+using System.Reflection;
 using System.Threading;
 using Microsoft.Win32;
 using Nano.Xapi.Netdisk;
@@ -41,6 +42,18 @@ namespace CalvinorPPTPlugin_x64.Tests
             CalviNor.Init(new ServerConfig { Host = disk });
             NdFsInfoResponse info = CalviNor.Agent.fs.InfoByPath(0, path);
             return info.Succeeded ? Path.Combine(CalviNor.Agent.Context.Root, "blobs", info.Item.Stor) : null;
+        }
+
+        /// <summary>
+        /// OfficeHost.exe /register or /unregister of the add-in class, as regasm calls it: the LoadBehavior,
+        /// FriendlyName and Description of Office's key of the add-in then, or null where there is no key.
+        /// </summary>
+        public static object[] Host(string verb, Type addin, RegistryKey hive, string key)
+        {
+            MethodInfo main = Assembly.Load("OfficeHost").GetType("OfficeHost.Program").GetMethod("Main", BindingFlags.Static | BindingFlags.NonPublic);
+            main.Invoke(null, new object[] { new[] { verb, addin.Assembly.Location, addin.FullName } });
+            using (RegistryKey added = hive.OpenSubKey(key))
+                return added == null ? null : new[] { added.GetValue("LoadBehavior"), added.GetValue("FriendlyName"), added.GetValue("Description") };
         }
 
         /// <summary>
