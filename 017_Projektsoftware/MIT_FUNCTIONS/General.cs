@@ -111,13 +111,13 @@ namespace MIT_FUNCTIONS
                 : Align == VAlign.VAlign_Center ? XLAlignmentVerticalValues.Center : XLAlignmentVerticalValues.Bottom;
         }
 
-        /// <summary>Writes Data[FromRow..ToRow, FromCol..ToCol] from the cell Start, moved by RowOffset and ColOffset.</summary>
+        /// <summary>Writes Data[FromRow..ToRow, FromCol..ToCol] as text from the cell Start, moved by RowOffset and ColOffset.</summary>
         public void fillExcelSheet(string Start, int RowOffset, int ColOffset, string[,] Data, int FromRow, int ToRow, int FromCol, int ToCol)
         {
             IXLCell s = Sheet.Cell(Start);
             for (int r = FromRow; r <= ToRow; r++)
                 for (int c = FromCol; c <= ToCol; c++)
-                    s.CellBelow(RowOffset + r - FromRow).CellRight(ColOffset + c - FromCol).Value = Data[r, c] ?? "";
+                    s.CellBelow(RowOffset + r - FromRow).CellRight(ColOffset + c - FromCol).SetValue(Data[r, c] ?? "");
         }
 
         public void close()

@@ -147,6 +147,7 @@ namespace Projektsoftware.Tests
                 Assert.Equal("ID", ws.Cell("B2").GetString());
                 Assert.Equal(Table.Rows[1].Cells[0].Value.ToString(), ws.Cell("B3").GetString());
                 Assert.Equal(Table.Rows[1].Cells[3].Value.ToString(), ws.Cell("E3").GetString());
+                Assert.Equal(Table.Rows[1].Cells[1].Value.ToString(), ws.Cell("C3").GetFormattedString());
                 Assert.True(ws.Cell("B4").IsEmpty());
             }
         }
