@@ -280,8 +280,12 @@ namespace Projektsoftware
                 SetStatus(MyResources.GetString("IDS_STAT_IMPORT_MIT_FILE"));
                 MITFormat = true;
 
+                // The import names the "MIT-File" device after the new file: its entry in the list follows.
+                USBStick MITStick = MyDataHandler.GetUSBStick("MIT-File");
+                int MITEntry = MITStick != null ? ComboDevice.Items.IndexOf(MITStick.GetRepresentativeName()) : -1;
                 MyErrorHandler.AddError(
                     MyDataHandler.ImportMIT(OpenFile.FileName));
+                if (MITEntry != -1) ComboDevice.Items[MITEntry] = MyDataHandler.GetUSBStick("MIT-File").GetRepresentativeName();
                 SetDefaultCursor();
 
                 if (MyErrorHandler.IsNoError())

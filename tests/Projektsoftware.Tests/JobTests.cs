@@ -133,6 +133,27 @@ namespace Projektsoftware.Tests
         }
 
         [Fact]
+        public void ASecondMitImportShowsTheSecondFilesDataSets()
+        {
+            AddStick("4245", 3);
+            string first = Path.Combine(dir, "first.mit"), second = Path.Combine(dir, "second.mit");
+            Get<SaveFileDialog>("SaveFile").FilterIndex = 2;
+            SelectAll();
+            using (Dialogs d = new Dialogs()) { d.Paths.Enqueue(first); Click("MenuExport_Click"); }
+            Table.ClearSelection();
+            Table.Rows[2].Selected = true;
+            string secondRow = Table.Rows[2].Cells[1].Value + " " + Table.Rows[2].Cells[2].Value;
+            using (Dialogs d = new Dialogs()) { d.Paths.Enqueue(second); Click("MenuExport_Click"); }
+            using (Dialogs d = new Dialogs()) { d.Paths.Enqueue(first); Click("MenuImport_Click"); }
+            using (Dialogs d = new Dialogs()) { d.Paths.Enqueue(second); Click("MenuImport_Click"); }
+            ComboBox combo = Get<ComboBox>("ComboDevice");
+            Assert.Equal("second", combo.SelectedItem.ToString().Trim());
+            Assert.DoesNotContain("first", combo.Items.Cast<string>().Select(n => n.Trim()));
+            Assert.Equal(4, Table.Rows.Count);
+            Assert.Contains(secondRow, Table.Rows.Cast<DataGridViewRow>().Select(r => r.Cells[1].Value + " " + r.Cells[2].Value));
+        }
+
+        [Fact]
         public void SelectedDataSetsAreExportedToXlsx()
         {
             AddStick("4244", 3);
