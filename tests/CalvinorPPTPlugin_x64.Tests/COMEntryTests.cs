@@ -162,6 +162,7 @@ namespace CalvinorPPTPlugin_x64.Tests
 
             Assert.Equal("文件上传: 请先登录网盘，再进行上传", Upload());
             client.Kill();
+            client.WaitForExit();
             Assert.Contains("\"action\":\"show_main_win\"", client.StandardOutput.ReadToEnd());
         }
 

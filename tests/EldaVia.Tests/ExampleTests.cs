@@ -86,6 +86,7 @@ namespace EldaVia.Tests
 
             Assert.Equal("create_upload: ERR_CLIENT_NOT_LOGINED", Example("\"" + report + "\"")[1]);
             client.Kill();
+            client.WaitForExit();
             Assert.Contains("\"action\":\"show_main_win\"", client.StandardOutput.ReadToEnd());
         }
 
