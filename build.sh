@@ -19,6 +19,9 @@ p = f = 0
 for x in glob.glob(sys.argv[1] + '/*.xml'):
     for a in ET.parse(x).getroot().iter('assembly'):
         p += int(a.get('passed', 0)); f += int(a.get('failed', 0)) + int(a.get('errors', 0))
+    for t in ET.parse(x).getroot().iter('test'):
+        if t.get('result') == 'Fail':
+            print('[FAIL]', t.get('name'), (t.findtext('failure/message') or '').strip()[:500], (t.findtext('failure/stack-trace') or '').strip()[:1500], sep='\n')
 print(f'{p} passed, {f} failed')
 PY
 exit $status

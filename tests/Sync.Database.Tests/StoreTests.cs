@@ -125,8 +125,10 @@ namespace Sync.Database.Tests
             range.Add(32, 48);
             cs.Downloads.UpdatePartRange("d1", 0, range);
             cs.Persist();
-            cs.Close();
+            // The worker may still be persisting the last change; closing after the restart keeps
+            // the memory store's document from being dropped mid-save.
             Restart();
+            cs.Close();
 
             cs = Dm.LoadCtrlStore(metaPath, "/s");
             Assert.True(cs.Stat.Succeed());
