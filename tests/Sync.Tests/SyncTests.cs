@@ -261,13 +261,15 @@ namespace Sync.Tests
             var data = new byte[96 * 1024 * 1024];
             new Random(40).NextBytes(data);
             File.WriteAllBytes(Directory.CreateDirectory(Path.Combine(Root, "resume")).FullName + "/big.bin", data);
-            var ss = Add(m, "resume", "gid:0/resume", SyncType.Up);
+            // a daily pair that is due now; disabling it mid-transfer returns though its next run is tomorrow
+            var ss = Add(m, "resume", "gid:0/resume", SyncType.Up, ScheduleType.Regular, XTime.UtcNow - XTime.UtcToday);
             var parts = Path.Combine(Root, "disk", "disk.test", "parts");
             Until(() => Directory.Exists(parts) && Directory.GetFiles(parts).Length > 0, 2);
-            ss.Disable();
+            Assert.True(System.Threading.Tasks.Task.Run(() => ss.Disable()).Wait(30000), "Disable hangs");
             var sent = Directory.GetFiles(parts).ToDictionary(x => x, File.GetLastWriteTimeUtc);
             Assert.Null(Remote("/resume/big.bin"));
 
+            ss.ChangeScheduleType(ScheduleType.RealTime, 0);
             ss.Enable();
             Until(() => Remote("/resume/big.bin") != null);
             Assert.Equal(Stor(Local("resume", "big.bin")), Remote("/resume/big.bin").Stor);

@@ -263,6 +263,8 @@ namespace Sync.Cores
 
         public void Idle()
         {
+            // A quit taken inside a slice stops the looper too, even when no run is due.
+            G.Verify(!IsStoped, "LERR_LOOPER_QUITED");
             var idle = Ctx.CalcDelay();
             if (idle <= 0) {
                 // Analysis is queued, not run inline, so messages already queued are handled
