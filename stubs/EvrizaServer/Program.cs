@@ -49,9 +49,9 @@ namespace EvrizaServer
             else if (File.Exists(file))
             {
                 body = File.ReadAllBytes(file);
-                // the licence check: a 29-character reply (read as PelroRen reads it, past a byte-order mark, and trimmed)
-                // would be a licence key, and this stand-in grants none
-                if (page == "3versionchk.php" && new StreamReader(new MemoryStream(body)).ReadToEnd().Trim().Length == 29) { body = Encoding.UTF8.GetBytes("Invalid"); }
+                // the licence check: a reply that is 29 characters long as PelroRen reads it (past a byte-order mark, untrimmed),
+                // or once trimmed, would be a licence key, and this stand-in grants none
+                if (page == "3versionchk.php" && new StreamReader(new MemoryStream(body)).ReadToEnd() is string reply && (reply.Length == 29 || reply.Trim().Length == 29)) { body = Encoding.UTF8.GetBytes("Invalid"); }
             }
             byte[] head = Encoding.ASCII.GetBytes((body == null ? "HTTP/1.0 404 Not Found" : "HTTP/1.0 200 OK") + "\r\nContent-Length: " + (body ?? new byte[0]).Length + "\r\nConnection: close\r\n\r\n");
             stream.Write(head, 0, head.Length);
