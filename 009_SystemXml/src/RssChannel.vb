@@ -114,11 +114,11 @@ Public Class RssChannel
             For Each x In Channel.ChildNodes
                 ' every child gets its own table, empty when it has no attributes.
                 hash = New Hashtable
-                If x.Name <> "item" Then
-                    ' a channel child name that appears twice makes Add throw, and read rethrows
-                    ' that as a plain Exception.
+                If x.Name <> "item" AndAlso Not _channelValues.ContainsKey(x.Name) Then
+                    ' a channel child name that appears twice keeps only its first value
+                    ' and attributes.
                     _channelValues.Add(x.Name, x.InnerText)
-                    For i = 0 To x.Attributes.Count - 1
+                    For i = 0 To If(x.Attributes Is Nothing, 0, x.Attributes.Count) - 1
                         hash.Add(x.Attributes(i).Name, x.Attributes(i).InnerText)
                     Next
                     _channelAtrValues.Add(x.Name, hash)
@@ -141,7 +141,7 @@ Public Class RssChannel
                 p = New Hashtable
                 If Not c.ContainsKey(y.Name) Then
                     c.Add(y.Name, y.InnerText)
-                    For a = 0 To y.Attributes.Count - 1
+                    For a = 0 To If(y.Attributes Is Nothing, 0, y.Attributes.Count) - 1
                         p.Add(y.Attributes(a).Name, y.Attributes(a).InnerText)
                     Next
                     ' attributes are kept only for the first child with a given name.
