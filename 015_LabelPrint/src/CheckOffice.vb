@@ -22,6 +22,7 @@ Public Class CheckOffice
         If Key Is Nothing Then
             Return False
         Else
+            Key.Close()
             Return True
         End If
 
