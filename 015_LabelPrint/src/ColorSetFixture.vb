@@ -45,7 +45,7 @@ Public Class ColorSetFixture
         colorSet.Add("licht blauw", "LightBlue")
         colorSet.Add("licht bruin", "LightBrown")
         colorSet.Add("licht grijs", "LightGray")
-        colorSet.Add("light groen", "LightGreen")
+        colorSet.Add("licht groen", "LightGreen")
         colorSet.Add("licht oranje", "LightOrange")
         colorSet.Add("magenta", "Magenta")
         colorSet.Add("mosterd", "Mustard")
