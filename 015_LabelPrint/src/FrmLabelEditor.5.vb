@@ -290,28 +290,28 @@ Partial Public Class frmLabelEditor
     ''' </summary>
     Public Sub resizeWidthOfSelectedControls()
 
-        ' Empty text does nothing; Double.Parse follows the current culture's decimal separator
-        ' and throws on text that is not a number.
-        If txtWidth.Text.Length > 0 Then
+        ' Empty text and text that is not a number do nothing; the current culture's decimal
+        ' separator applies.
+        Dim widthMm As Double
+        If txtWidth.Text.Length > 0 AndAlso Double.TryParse(txtWidth.Text, widthMm) Then
             ' All dragging panels and borders go first; panels come back only for changed items,
             ' and borders are redrawn once at the end.
             RemoveDraggingPanels()
             removeAllSelectBorders()
-            Dim width As Integer = scaler.MilimetersToPixels(Double.Parse(txtWidth.Text), dpi)
+            Dim width As Integer = scaler.MilimetersToPixels(widthMm, dpi)
             ' For lines the width is applied along X: the end point keeps its Y and is set width
-            ' pixels left or right of the start, the side picked by the sign of the Y difference.
+            ' pixels left or right of the start, the side picked by the sign of the X difference.
             For Each thing As Object In selectedObjects
 
                 If TypeOf thing Is ShapeContainer Then
                     For Each aLine As LineShape In thing.Shapes
-                        Dim Vimmm As Integer = calculateDifference(aLine.StartPoint.Y, aLine.EndPoint.Y)
+                        Dim Himmm As Integer = calculateDifference(aLine.StartPoint.X, aLine.EndPoint.X)
 
-                        If width <> Math.Abs(Vimmm) Then
-                            Dim Himmm As Integer = calculateDifference(aLine.StartPoint.X, aLine.EndPoint.X)
+                        If width <> Math.Abs(Himmm) Then
                             ' The undo entry is added before the points change, so it records the
                             ' old line.
                             undoController.AddItem(thing, "lineChanged")
-                            If Vimmm < 0 Then
+                            If Himmm > 0 Then
                                 aLine.EndPoint = New Point(aLine.StartPoint.X - width, aLine.EndPoint.Y)
                             Else
                                 aLine.EndPoint = New Point(aLine.StartPoint.X + width, aLine.EndPoint.Y)
