@@ -157,6 +157,8 @@ Public Class LabelGenerator
         If pnlLabel.Controls.Count > 0 Then 'there are things added allready
             pnlLabel.Controls.Clear()
         End If
+        links.Clear()
+        groupObjects.Clear()
         pnlLabel.BorderStyle = BorderStyle.FixedSingle
 
         'We read the type of paper the label is designded for
@@ -752,6 +754,7 @@ Public Class LabelGenerator
                 Dim mypen As New Pen(myline.BorderColor, myline.BorderWidth)
                 mypen.DashStyle = myline.BorderStyle
                 g.DrawLine(mypen, myline.StartPoint, myline.EndPoint)
+                mypen.Dispose()
             End If
         Next
 
@@ -769,7 +772,9 @@ Public Class LabelGenerator
                 Dim l As TurnableLabel = CType(c, TurnableLabel)
 
                 'we make our font instance to avoid getting a bitmap extremly small!
+                Dim oldFont As System.Drawing.Font = l.Font
                 l.Font = New System.Drawing.Font(l.Font.FontFamily.Name, l.Font.Size, l.Font.Style)
+                oldFont.Dispose()
                 ' The first field of AccessibleDescription holds the rotation angle written by
                 ' addTurnableLabel. An empty field counts as 0.
                 Dim s As String = l.AccessibleDescription.Split("|")(0)
@@ -784,6 +789,7 @@ Public Class LabelGenerator
                 l.TextOrientation = TurnableLabel.Orientation.Rotate
                 Dim img As Bitmap = l.DrawAsImage
                 g.DrawImage(img, l.Location)
+                img.Dispose()
 
             ElseIf TypeOf (c) Is ShapeContainer Then
                 Dim shapeContainer As ShapeContainer = c
@@ -792,12 +798,14 @@ Public Class LabelGenerator
                     Dim mypen As New Pen(myline.BorderColor, myline.BorderWidth)
                     mypen.DashStyle = myline.BorderStyle
                     g.DrawLine(mypen, myline.StartPoint, myline.EndPoint)
+                    mypen.Dispose()
                 End If
             End If
         Next
 
         ' Stamping the resolution lets a printer map the pixels back to the label's physical size.
         bmp.SetResolution(dpi, dpi)
+        g.Dispose()
         Return bmp
 
 
@@ -834,10 +842,10 @@ Public Class LabelGenerator
                 Dim myline As LineShape = CType(sc.Shapes.Cast(Of Object)().ElementAtOrDefault(0), LineShape)
 
                 ' then we get all locations to mm
-                Dim startX As Integer = scaler.PixelsToMilimeters(myline.StartPoint.X, oldDpi)
-                Dim startY As Integer = scaler.PixelsToMilimeters(myline.StartPoint.Y, oldDpi)
-                Dim endX As Integer = scaler.PixelsToMilimeters(myline.EndPoint.X, oldDpi)
-                Dim endY As Integer = scaler.PixelsToMilimeters(myline.EndPoint.Y, oldDpi)
+                Dim startX As Double = scaler.PixelsToMilimeters(myline.StartPoint.X, oldDpi)
+                Dim startY As Double = scaler.PixelsToMilimeters(myline.StartPoint.Y, oldDpi)
+                Dim endX As Double = scaler.PixelsToMilimeters(myline.EndPoint.X, oldDpi)
+                Dim endY As Double = scaler.PixelsToMilimeters(myline.EndPoint.Y, oldDpi)
 
                 ' size line
                 Dim thickness As Double = scaler.PixelsToMilimeters(myline.BorderWidth, oldDpi)
@@ -849,8 +857,9 @@ Public Class LabelGenerator
 
             Else
                 ' then we get the height and width
-                width = scaler.PixelsToMilimeters(controle.Width, dpi)
-                heigth = scaler.PixelsToMilimeters(controle.Height, dpi)
+                width = scaler.PixelsToMilimeters(controle.Width, oldDpi)
+                heigth = scaler.PixelsToMilimeters(controle.Height, oldDpi)
+                controle.Location = New Point(scaler.MilimetersToPixels(scaler.PixelsToMilimeters(controle.Location.X, oldDpi), dpi), scaler.MilimetersToPixels(scaler.PixelsToMilimeters(controle.Location.Y, oldDpi), dpi))
 
                 ' if image, resize image
                 If TypeOf (controle) Is PictureBox Then
@@ -929,7 +938,7 @@ Public Class LabelGenerator
                 height = controle.Location.Y
 
                 'first we scale the location if it's not positioned
-                If height > 0 And width > 0 Then
+                If height > 0 Or width > 0 Then
                     controle.Location = New Point(scaler.MilimetersToPixels(width, dpi), scaler.MilimetersToPixels(height, dpi))
                 End If
 
