@@ -11,7 +11,7 @@ Public Class Logger
             stream.Write(vbNewLine + " ----------COMPINFO----------" + vbNewLine)
             stream.Write(compinfo.ToString())
         End If
-        stream.Write(vbNewLine + Date.Now.ToString("yyyy/MM/dd hh:mm:ss") + " - " + level.ToUpper() + " - " + exception.ToString())
+        stream.Write(vbNewLine + Date.Now.ToString("yyyy/MM/dd HH:mm:ss") + " - " + level.ToUpper() + " - " + exception.ToString())
         stream.Close()
     End Sub
     Public Shared Sub gfx(ByVal msg As String, ByVal level As String)
@@ -20,7 +20,7 @@ Public Class Logger
         If Not File.Exists(path) Then
             File.Create(path)
         End If
-        stream.Write(vbNewLine + Date.Now.ToString("yyyy/MM/dd hh:mm:ss") + " - " + level.ToUpper() + " - " + msg)
+        stream.Write(vbNewLine + Date.Now.ToString("yyyy/MM/dd HH:mm:ss") + " - " + level.ToUpper() + " - " + msg)
         stream.Close()
     End Sub
 
