@@ -50,10 +50,14 @@ Public Class TurnableLabel
                 If lineWidth < width Then
                     Dim Scaler As New Scaler
                     If Me.DPI > 0 Then
-                        Dim milimeters As Double = Scaler.PixelsToMilimeters(Me.CreateGraphics.MeasureString(oldText(i), Me.Font).Width, 96)
-                        lineWidth += Scaler.MilimetersToPixels(milimeters, Me.DPI)
+                        Using g As Graphics = Me.CreateGraphics
+                            Dim milimeters As Double = Scaler.PixelsToMilimeters(g.MeasureString(oldText(i), Me.Font).Width, 96)
+                            lineWidth += Scaler.MilimetersToPixels(milimeters, Me.DPI)
+                        End Using
                     Else
-                        lineWidth += Me.CreateGraphics.MeasureString(oldText(i), Me.Font).Width * 0.65
+                        Using g As Graphics = Me.CreateGraphics
+                            lineWidth += g.MeasureString(oldText(i), Me.Font).Width * 0.65
+                        End Using
                     End If
                 Else
                     Me.Text = Me.Text + newLine + Environment.NewLine
@@ -85,7 +89,7 @@ Public Class TurnableLabel
 
     Protected Overrides Sub OnPaint(e As System.Windows.Forms.PaintEventArgs)
 
-        Dim textBrush As System.Drawing.Brush = New SolidBrush(Me.ForeColor)
+        Using textBrush As System.Drawing.Brush = New SolidBrush(Me.ForeColor)
         Dim width As Single = e.Graphics.MeasureString(value, Font).Width
         Dim height As Single = e.Graphics.MeasureString(value, Font).Height
 
@@ -107,6 +111,7 @@ Public Class TurnableLabel
                 e.Graphics.DrawString(value, Me.Font, textBrush, 0, 0)
                 e.Graphics.ResetTransform()
         End Select
+        End Using
 
     End Sub
     Public Overrides Property Text As String
@@ -166,23 +171,27 @@ Public Class TurnableLabel
         Dim img As New Bitmap(CInt(Me.Width * 6.25), CInt(Me.Height * 6.25))
         img.SetResolution(600, 600)
 
-        Dim grafx As Graphics = Graphics.FromImage(img)
-        Dim width As Single = grafx.MeasureString(value, New Font(Me.Font.FontFamily.Name, CSng(Me.Font.Size * 6.25), Me.Font.Style)).Width - 15
-        Dim height As Single = grafx.MeasureString(value, New Font(Me.Font.FontFamily.Name, CSng(Me.Font.Size * 6.25), Me.Font.Style)).Height - 15
-        Dim textBrush As System.Drawing.Brush = New SolidBrush(Me.ForeColor)
+        Using grafx As Graphics = Graphics.FromImage(img)
+        Using scaledFont As New Font(Me.Font.FontFamily.Name, CSng(Me.Font.Size * 6.25), Me.Font.Style)
+        Dim width As Single = grafx.MeasureString(value, scaledFont).Width - 15
+        Dim height As Single = grafx.MeasureString(value, scaledFont).Height - 15
+        Using textBrush As System.Drawing.Brush = New SolidBrush(Me.ForeColor)
         Dim calculatedAngle As Double = (RAngle / 180) * Math.PI
         If (RAngle >= 0 And RAngle < 90) Or (RAngle < -270 And RAngle >= -360) Then
             grafx.TranslateTransform(CInt(Math.Sin(calculatedAngle) * height), 0)
         ElseIf (RAngle >= 90 And RAngle < 180) Or (RAngle < -180 And RAngle >= -270) Then
-            grafx.TranslateTransform(Me.ClientRectangle.Width, CInt(height - Math.Sin(calculatedAngle) * height))
+            grafx.TranslateTransform(CSng(Me.ClientRectangle.Width * 6.25), CInt(height - Math.Sin(calculatedAngle) * height))
         ElseIf (RAngle >= 180 And RAngle < 270) Or (RAngle < -90 And RAngle >= -180) Then
-            grafx.TranslateTransform(Me.ClientRectangle.Width + CInt(Math.Sin(calculatedAngle) * height), Me.ClientRectangle.Height)
+            grafx.TranslateTransform(CSng(Me.ClientRectangle.Width * 6.25) + CInt(Math.Sin(calculatedAngle) * height), CSng(Me.ClientRectangle.Height * 6.25))
         Else
-            grafx.TranslateTransform(0, Me.ClientRectangle.Height - CInt(Math.Cos(calculatedAngle) * height))
+            grafx.TranslateTransform(0, CSng(Me.ClientRectangle.Height * 6.25) - CInt(Math.Cos(calculatedAngle) * height))
         End If
         grafx.RotateTransform(System.Convert.ToSingle(RAngle))
-        grafx.DrawString(value, New Font(Me.Font.FontFamily.Name, CSng(Me.Font.Size * 6.25), Me.Font.Style), textBrush, 0, 0)
+        grafx.DrawString(value, scaledFont, textBrush, 0, 0)
         grafx.ResetTransform()
+        End Using
+        End Using
+        End Using
 
 
         Return img
