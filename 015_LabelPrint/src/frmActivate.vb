@@ -191,6 +191,6 @@ Public Class frmActivate
 
     Private Sub frmActivate_Paint(sender As Object, e As PaintEventArgs) Handles MyBase.Paint
         ' The form has no border style, so a solid black frame is painted here.
-        System.Windows.Forms.ControlPaint.DrawBorder(e.Graphics, e.ClipRectangle, Color.Black, System.Windows.Forms.ButtonBorderStyle.Solid)
+        System.Windows.Forms.ControlPaint.DrawBorder(e.Graphics, Me.ClientRectangle, Color.Black, System.Windows.Forms.ButtonBorderStyle.Solid)
     End Sub
 End Class
