@@ -48,6 +48,7 @@ Public Class frmAdvancedLinkForColors
         If res = DialogResult.OK Then
             link.setColorset(editform.getColors())
         End If
+        editform.Dispose()
     End Sub
 
     Sub New(ByVal list As ArrayList)
@@ -96,7 +97,7 @@ Public Class frmAdvancedLinkForColors
     End Sub
 
     Private Sub frmAdvancedLinkForColors_Paint(sender As Object, e As PaintEventArgs) Handles Me.Paint
-        ControlPaint.DrawBorder(e.Graphics, e.ClipRectangle, Color.Black, ButtonBorderStyle.Solid)
+        ControlPaint.DrawBorder(e.Graphics, Me.ClientRectangle, Color.Black, ButtonBorderStyle.Solid)
     End Sub
 
     Private Sub btnExit_Click(sender As Object, e As EventArgs) Handles btnExit.Click
