@@ -173,6 +173,7 @@ Partial Public Class frmLabelEditor
             g.InterpolationMode = InterpolationMode.HighQualityBicubic
             g.DrawImage(customLogo, New Rectangle(0, 0, 80, 80), New Rectangle(0, 0, customLogo.Width, customLogo.Height), GraphicsUnit.Pixel)
             g.Dispose()
+            customLogo.Dispose()
 
             ' The tag keeps the source path so the logo can be rebuilt from it later.
             addImage("logo", b, namechoose.path & "|Up|Custom", New Point(0, 0), False)
