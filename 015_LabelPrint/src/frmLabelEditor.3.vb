@@ -124,8 +124,9 @@ Partial Public Class frmLabelEditor
             ' Only the first selected object leaves its group.
             Dim tmpObject As Object = selectedObjects(0)
             If groupObjects.Contains(tmpObject) Then
-                manageGroupingPanel(groupObjects.Item(tmpObject).ToString)
+                Dim oldGroup As String = groupObjects.Item(tmpObject).ToString
                 groupObjects.Remove(tmpObject)
+                manageGroupingPanel(oldGroup)
                 selectedObjects.Clear()
                 addOrRemoveObjectToSelection(tmpObject)
             End If
@@ -190,6 +191,7 @@ Partial Public Class frmLabelEditor
             resetEditor()
             loadLabel(openForm.getPath)
         End If
+        openForm.Dispose()
         ' Runs even when the dialog is cancelled.
         refreshBackground()
     End Sub
