@@ -12,6 +12,7 @@ Partial Public Class frmLabelEditor
         ' Set before any control is created and cleared at the very end on both branches, so it
         ' stays True for the whole load.
         loadingALabel = True
+        Try
         Dim dsg As DataSetGenerator = New DataSetGenerator()
         Dim document As XmlDocument
         document = New XmlDocument()
@@ -74,7 +75,7 @@ Partial Public Class frmLabelEditor
                 pnlMoveDataGrid.dataSet = dtsData
                 generateMenus()
             End If
-            setlblLabelNameText(arr(arr.Length - 1).Split(".")(0))
+            setlblLabelNameText(System.IO.Path.GetFileNameWithoutExtension(arr(arr.Length - 1)))
 
             ' Read datalink
             Dim datalink As XmlElement
@@ -265,10 +266,12 @@ Partial Public Class frmLabelEditor
             _path = path
         End If
 
+        Finally
         ' Resetting changed here means the form is not treated as modified because of what the
         ' load itself did.
         changed = False
         loadingALabel = False
+        End Try
     End Sub
 
 
