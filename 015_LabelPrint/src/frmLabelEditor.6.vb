@@ -8,14 +8,15 @@ Partial Public Class frmLabelEditor
     Inherits System.Windows.Forms.Form
 
     Public Sub resizeHeigthOfSelectedControls()
-        ' Only empty text is skipped; text that Double.Parse cannot read throws.
-        If Me.txtHeigth.Text.Length > 0 Then
+        ' Empty text and text that is not a number are skipped.
+        Dim heightMm As Double
+        If Me.txtHeigth.Text.Length > 0 AndAlso Double.TryParse(Me.txtHeigth.Text, heightMm) Then
             ' All handles and select borders are cleared first. The loop adds dragging panels back
             ' only for the elements it changes, and the borders are redrawn at the end.
             RemoveDraggingPanels()
             Me.removeAllSelectBorders()
 
-            Dim height As Integer = scaler.MilimetersToPixels(Double.Parse(Me.txtHeigth.Text), Me.dpi)
+            Dim height As Integer = scaler.MilimetersToPixels(heightMm, Me.dpi)
             For Each selectedControl In Me.selectedObjects
                 If TypeOf selectedControl Is ShapeContainer Then
 
@@ -80,11 +81,12 @@ Partial Public Class frmLabelEditor
     End Sub
 
     Public Sub relocateSelectedControlsToLeft()
-        If Me.txtLeft.Text.Length > 0 Then
+        Dim xMm As Double
+        If Me.txtLeft.Text.Length > 0 AndAlso Double.TryParse(Me.txtLeft.Text, xMm) Then
             RemoveDraggingPanels()
             Me.removeAllSelectBorders()
 
-            Dim x As Integer = scaler.MilimetersToPixels(Double.Parse(Me.txtLeft.Text), Me.dpi)
+            Dim x As Integer = scaler.MilimetersToPixels(xMm, Me.dpi)
             For Each selectedControl In Me.selectedObjects
                 If TypeOf selectedControl Is ShapeContainer Then
 
@@ -131,11 +133,12 @@ Partial Public Class frmLabelEditor
     End Sub
 
     Public Sub relocateSelectedControlsToTop()
-        If Me.txtTop.Text.Length > 0 Then
+        Dim yMm As Double
+        If Me.txtTop.Text.Length > 0 AndAlso Double.TryParse(Me.txtTop.Text, yMm) Then
             RemoveDraggingPanels()
             Me.removeAllSelectBorders()
 
-            Dim y As Integer = scaler.MilimetersToPixels(Double.Parse(Me.txtTop.Text), Me.dpi)
+            Dim y As Integer = scaler.MilimetersToPixels(yMm, Me.dpi)
             For Each selectedControl In Me.selectedObjects
                 If TypeOf selectedControl Is ShapeContainer Then
 
