@@ -107,7 +107,7 @@ Public Class frmLicense
 
     Private Sub frmLicense_Paint(sender As Object, e As PaintEventArgs) Handles Me.Paint
         ' The form has no border style, so this paint draws the outline.
-        ControlPaint.DrawBorder(e.Graphics, e.ClipRectangle,
+        ControlPaint.DrawBorder(e.Graphics, Me.ClientRectangle,
                                 Color.Black, ButtonBorderStyle.Solid)
     End Sub
 End Class
