@@ -30,7 +30,7 @@ Public Class frmMain
     Protected Overrides Sub WndProc(ByRef m As Message)
 
         Select Case m.Msg
-            Case 14
+            Case &H14
                 MyBase.WndProc(m)
                 ' The base handler runs first, then a delayed refresh is queued on a separate
                 ' thread, so the message itself is never held up by the delay.
@@ -52,6 +52,10 @@ Public Class frmMain
                 ' Refresh has to run on the UI thread. Invoke waits until it has finished, so the
                 ' mutex stays held for the whole refresh.
                 Me.Invoke(dlgt)
+            Catch ex As ObjectDisposedException
+                ' The form was closed during the delay, so there is nothing left to refresh.
+            Catch ex As InvalidOperationException
+                ' The window handle is already gone, so there is nothing left to refresh.
             Finally
                 ' A Mutex belongs to the thread that acquired it, so the release must stay on this
                 ' worker thread, in the same method as WaitOne.
@@ -388,6 +392,7 @@ Public Class frmMain
                         newFrm.Show()
                         newFrm.newLabel(dialog.getLabelCategory, dialog.getLabelSort)
                     End If
+                    dialog.Dispose()
                 Else
                     newFrm.Show()
                     newFrm.newLabel(util.readXmlValue(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) + "\ALP" + "\settings\Settings.xml", "//settings/defaultCategory").ToString, util.readXmlValue(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) + "\ALP" + "\settings\Settings.xml", "//settings/defaultLabel/name").ToString)
@@ -415,6 +420,7 @@ Public Class frmMain
                     frm.Show()
                     frm.loadLabel(dialog.getPath())
                 End If
+                dialog.Dispose()
             End If
         End If
     End Sub
