@@ -274,14 +274,14 @@ Public Class frmMasterEditor
         newPanel.Location = New Point(x, y)
         newPanel.BackColor = Color.LightGray
         newPanel.BorderStyle = BorderStyle.FixedSingle
-        Dim margin As Double = pnlPage.Width - rightMargin - leftMargin
+        Dim margin As Double = pnlPage.Width - (rightMargin / percentSmaller)
 
         ' verticalMargin is the gap between columns and horizontalMargin the gap between rows, the
         ' same pairing as CalculateTotalPanels.
-        x += (newPanel.Width / percentSmaller) + (verticalMargin / percentSmaller)
-        If x + (newPanel.Width / percentSmaller) + (verticalMargin / percentSmaller) > margin Then
+        x += newPanel.Width + (verticalMargin / percentSmaller)
+        If x + newPanel.Width + (verticalMargin / percentSmaller) > margin Then
             x = leftMargin / percentSmaller
-            y += (newPanel.Height / percentSmaller) + (horizontalMargin / percentSmaller)
+            y += newPanel.Height + (horizontalMargin / percentSmaller)
         End If
 
         ' pnlPage must hold only label panels, because btnSave stores its control count as the
@@ -419,7 +419,9 @@ Public Class frmMasterEditor
         Dim path As String = System.Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) + "\ALP\pages\" + pagename + ".xml"
         Dim flag As Boolean = Nothing
 
-        If Not String.IsNullOrEmpty(pagename) Then
+        If Not String.IsNullOrEmpty(pagename) AndAlso pagename.IndexOfAny(System.IO.Path.GetInvalidFileNameChars()) >= 0 Then
+            frmMessagebox.showMessagebox(pagename, list("msgNamePageTitle"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+        ElseIf Not String.IsNullOrEmpty(pagename) Then
             If File.Exists(path) Then
                 Dim result As Windows.Forms.DialogResult = frmMessagebox.showMessagebox(list("msgOverwrite"), list("msgOverwriteTitle"), System.Windows.Forms.MessageBoxButtons.YesNoCancel, MessageBoxIcon.Information)
                 If result = DialogResult.Yes Then
