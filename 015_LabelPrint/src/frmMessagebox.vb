@@ -68,8 +68,8 @@ Public Class frmMessagebox
         lblText.Text = text
         pbIcon.Image = Nothing
         buttons = MessageBoxButtons.OK
-        Me.AcceptButton = btnButton1
-        btnButton2.Text = "OK"
+        Me.AcceptButton = btnButton2
+        btnButton2.Text = strOk
         btnButton1.Visible = False
         btnButton2.Visible = True
         btnButton3.Visible = False
@@ -83,8 +83,8 @@ Public Class frmMessagebox
             lblText.Text = text
             pbIcon.Image = Nothing
             buttons = MessageBoxButtons.OK
-            AcceptButton = btnButton1
-            btnButton2.Text = "OK"
+            AcceptButton = btnButton2
+            btnButton2.Text = strOk
             btnButton1.Visible = False
             btnButton2.Visible = True
             btnButton3.Visible = False
@@ -100,10 +100,10 @@ Public Class frmMessagebox
             Me.buttons = buttons
             Select Case buttons
                 Case MessageBoxButtons.OK
-                    AcceptButton = btnButton1
+                    AcceptButton = btnButton2
                     ' A single button goes in the middle slot. btnButton2 spans x 158 to 258, so
                     ' its centre of 208 sits in the middle of the 418-wide form.
-                    btnButton2.Text = "OK"
+                    btnButton2.Text = strOk
                     btnButton1.Visible = False
                     btnButton2.Visible = True
                     btnButton3.Visible = False
@@ -112,8 +112,8 @@ Public Class frmMessagebox
                     ' Pressing Esc clicks btnButton3, which returns Cancel in OKCancel and
                     ' YesNoCancel.
                     CancelButton = btnButton3
-                    btnButton2.Text = "OK"
-                    btnButton3.Text = "Cancel"
+                    btnButton2.Text = strOk
+                    btnButton3.Text = strCancel
                     btnButton1.Visible = False
                     btnButton2.Visible = True
                     btnButton3.Visible = True
@@ -121,9 +121,9 @@ Public Class frmMessagebox
                 Case MessageBoxButtons.YesNoCancel
                     AcceptButton = btnButton1
                     CancelButton = btnButton3
-                    btnButton1.Text = "Yes"
-                    btnButton2.Text = "No"
-                    btnButton3.Text = "Cancel"
+                    btnButton1.Text = strYes
+                    btnButton2.Text = strNo
+                    btnButton3.Text = strCancel
                     btnButton1.Visible = True
                     btnButton2.Visible = True
                     btnButton3.Visible = True
@@ -132,8 +132,8 @@ Public Class frmMessagebox
                     AcceptButton = btnButton2
                     CancelButton = btnButton3
                     btnButton1.Text = ""
-                    btnButton2.Text = "Yes"
-                    btnButton3.Text = "No"
+                    btnButton2.Text = strYes
+                    btnButton3.Text = strNo
                     btnButton1.Visible = False
                     btnButton2.Visible = True
                     btnButton3.Visible = True
@@ -176,16 +176,16 @@ Public Class frmMessagebox
             ' earlier call on this instance left it.
             Select Case buttons
                 Case MessageBoxButtons.OK
-                    AcceptButton = btnButton1
-                    btnButton2.Text = "OK"
+                    AcceptButton = btnButton2
+                    btnButton2.Text = strOk
                     btnButton1.Visible = False
                     btnButton2.Visible = True
                     btnButton3.Visible = False
                 Case MessageBoxButtons.OKCancel
                     AcceptButton = btnButton2
                     CancelButton = btnButton3
-                    btnButton2.Text = "OK"
-                    btnButton3.Text = "Cancel"
+                    btnButton2.Text = strOk
+                    btnButton3.Text = strCancel
                     btnButton1.Visible = False
                     btnButton2.Visible = True
                     btnButton3.Visible = True
@@ -193,10 +193,20 @@ Public Class frmMessagebox
                 Case MessageBoxButtons.YesNoCancel
                     AcceptButton = btnButton1
                     CancelButton = btnButton3
-                    btnButton1.Text = "Yes"
-                    btnButton2.Text = "No"
-                    btnButton3.Text = "Cancel"
+                    btnButton1.Text = strYes
+                    btnButton2.Text = strNo
+                    btnButton3.Text = strCancel
                     btnButton1.Visible = True
+                    btnButton2.Visible = True
+                    btnButton3.Visible = True
+
+                Case MessageBoxButtons.YesNo
+                    AcceptButton = btnButton2
+                    CancelButton = btnButton3
+                    btnButton1.Text = ""
+                    btnButton2.Text = strYes
+                    btnButton3.Text = strNo
+                    btnButton1.Visible = False
                     btnButton2.Visible = True
                     btnButton3.Visible = True
 
@@ -232,7 +242,7 @@ Public Class frmMessagebox
             Case MessageBoxButtons.YesNoCancel
                 Me.DialogResult = Windows.Forms.DialogResult.No
             Case MessageBoxButtons.YesNo
-
+                Me.DialogResult = Windows.Forms.DialogResult.Yes
         End Select
     End Sub
 
@@ -246,12 +256,14 @@ Public Class frmMessagebox
     Private Sub btnButton3_Click(sender As Object, e As EventArgs) Handles btnButton3.Click
         If buttons = MessageBoxButtons.YesNoCancel Or buttons = MessageBoxButtons.OKCancel Then
             Me.DialogResult = Windows.Forms.DialogResult.Cancel
+        ElseIf buttons = MessageBoxButtons.YesNo Then
+            Me.DialogResult = Windows.Forms.DialogResult.No
         End If
 
     End Sub
 
     Private Sub frmMessagebox_Paint(sender As Object, e As PaintEventArgs) Handles Me.Paint
         ' The form has no system border, so this draws a one-pixel black outline instead.
-        ControlPaint.DrawBorder(e.Graphics, e.ClipRectangle, Color.Black, ButtonBorderStyle.Solid)
+        ControlPaint.DrawBorder(e.Graphics, Me.ClientRectangle, Color.Black, ButtonBorderStyle.Solid)
     End Sub
 End Class
