@@ -121,7 +121,7 @@ Public Class frmOpenDialog
     End Sub
 
     Private Sub btnRename_Click(sender As Object, e As EventArgs) Handles btnRename.Click
-        If tvManager.SelectedNode.Name.Equals("Labels") Then Exit Sub
+        If tvManager.SelectedNode Is Nothing OrElse tvManager.SelectedNode.Name.Equals("Labels") Then Exit Sub
         rename()
     End Sub
 
@@ -221,7 +221,7 @@ Public Class frmOpenDialog
                 str &= el & vbNewLine
             Next
 
-            MessageBox.Show(str)
+            System.Diagnostics.Debug.WriteLine(str)
 
             undoMemory.RemoveAt(undoMemory.Count - 1)
         End If
@@ -231,13 +231,15 @@ Public Class frmOpenDialog
         If (Not redoMemory.Count = 0) Then
             Dim undoActions As List(Of String) = New List(Of String)
 
-            For i As Integer = 0 To redoMemory(0).Count - 1
+            For i As Integer = redoMemory(redoMemory.Count - 1).Count - 1 To 0 Step -1
 
                 Dim splitPath As String() = redoMemory.Item(redoMemory.Count - 1).Item(i).Split("\")
 
-                ' Find matches on node Name across the whole tree, so with duplicate names the
-                ' first match is taken.
-                Dim NodeToDelete As TreeNode = tvManager.Nodes.Find(splitPath(splitPath.Count() - 1).Split("|")(0), True).FirstOrDefault()
+                ' Find matches on node Name across the whole tree; of those, the node at the
+                ' stored path is taken.
+                Dim storedPath As String = redoMemory.Item(redoMemory.Count - 1).Item(i).Split("|")(0)
+                Dim NodeToDelete As TreeNode = tvManager.Nodes.Find(splitPath(splitPath.Count() - 1).Split("|")(0), True).FirstOrDefault(Function(n) n.FullPath.Equals(storedPath))
+                If NodeToDelete Is Nothing Then Continue For
 
                 undoActions.Add(NodeToDelete.FullPath & "|" & NodeToDelete.Tag)
 
@@ -247,7 +249,7 @@ Public Class frmOpenDialog
             Next
 
             undoMemory.Add(undoActions)
-            redoMemory.RemoveAt(0)
+            redoMemory.RemoveAt(redoMemory.Count - 1)
         End If
     End Sub
     Private Sub loadTvManagerNodes()
@@ -263,10 +265,13 @@ Public Class frmOpenDialog
 
         NewFolderName = InputBox(list.Item("msgNameFolder"), (list.Item("msgNameFolderTitle")))
 
+        If NewFolderName.Trim.Equals("") Then Exit Sub
+
         If Not System.IO.Directory.Exists(pathToDocuments & "\ALP\" & tvManager.SelectedNode.FullPath & "\" & NewFolderName) Then
             System.IO.Directory.CreateDirectory((pathToDocuments & "\ALP\" & tvManager.SelectedNode.FullPath & "\" & NewFolderName))
 
             Dim newNode As TreeNode = New TreeNode(NewFolderName)
+            newNode.Name = NewFolderName
             newNode.Tag = "folder"
 
             tvManager.SelectedNode.Nodes.Add(newNode)
@@ -304,9 +309,11 @@ Public Class frmOpenDialog
                 End If
             Else
                 If Not System.IO.Directory.Exists(pathToDocuments & "\ALP\" & tvManager.SelectedNode.Parent.FullPath & "\" & newName) Then
+                    Dim oldPath As String = tvManager.SelectedNode.FullPath
                     FileIO.FileSystem.RenameDirectory(pathToDocuments & "\ALP\" & tvManager.SelectedNode.FullPath, newName)
 
                     Call editManager(newName)
+                    Call updateUndoPaths(oldPath & "\", tvManager.SelectedNode.FullPath & "\")
                 Else
                     Call renameErrorRetry()
                 End If
@@ -319,6 +326,23 @@ Public Class frmOpenDialog
         ' Name is kept equal to Text because redo looks nodes up by Name.
         tvManager.SelectedNode.Name = newname
         tvManager.SelectedNode.Text = newname
+    End Sub
+
+    Private Sub updateUndoPaths(oldPrefix As String, newPrefix As String)
+        For Each undoElement As List(Of String) In undoMemory.Concat(redoMemory)
+            For k As Integer = 0 To undoElement.Count - 1
+                If undoElement(k).StartsWith(oldPrefix, StringComparison.Ordinal) Then
+                    undoElement(k) = newPrefix & undoElement(k).Substring(oldPrefix.Length)
+                End If
+            Next
+        Next
+    End Sub
+
+    Private Sub recordChildren(node As TreeNode, actions As List(Of String))
+        For Each child As TreeNode In node.Nodes
+            Call recordChildren(child, actions)
+            actions.Add(child.FullPath & "|" & child.Tag)
+        Next
     End Sub
 
     Private Sub renameErrorRetry()
@@ -366,7 +390,7 @@ Public Class frmOpenDialog
         Dim del As Boolean = False
 
 
-        If tvManager.Nodes.Count = 0 Or NodeToDelete.Name.Equals("Labels") Then Exit Sub
+        If tvManager.Nodes.Count = 0 OrElse NodeToDelete Is Nothing OrElse NodeToDelete.Name.Equals("Labels") Then Exit Sub
 
         If Not redo Then
             If (frmMessagebox.showMessagebox(list.Item("msgYouSure"), list.Item("msgDeleting"), MessageBoxButtons.YesNoCancel, MessageBoxIcon.Warning) = DialogResult.Yes) Then
@@ -381,6 +405,7 @@ Public Class frmOpenDialog
                     ' The path is read before Remove because FullPath needs the node to still be
                     ' in the tree. Each pass takes the current first child, since removing it
                     ' shifts the rest down.
+                    Call recordChildren(NodeToDelete.Nodes(0), undoActions)
                     undoActions.Add(NodeToDelete.Nodes(0).FullPath & "|" & NodeToDelete.Nodes(0).Tag)
                     NodeToDelete.Nodes(0).Remove()
                 Next
@@ -432,7 +457,7 @@ Public Class frmOpenDialog
 
     Private Sub frmOpenDialog_Paint(sender As Object, e As PaintEventArgs) Handles Me.Paint
         ' The form has no system border, so an outline is drawn by hand.
-        ControlPaint.DrawBorder(e.Graphics, e.ClipRectangle, Color.Black, ButtonBorderStyle.Solid)
+        ControlPaint.DrawBorder(e.Graphics, Me.ClientRectangle, Color.Black, ButtonBorderStyle.Solid)
     End Sub
 
     Private Sub tvManager_DoubleClick(sender As Object, e As EventArgs) Handles tvManager.DoubleClick
