@@ -10,6 +10,11 @@ Public Class frmPrintPreview
     Dim restoreWidth As Integer = Me.Width
 
 
+    Private Sub frmPrintPreview_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        restoreHeight = Me.Height
+        restoreWidth = Me.Width
+    End Sub
+
     Private Sub Sync()
         curPos = Cursor.Position
         appSize = Me.Size
@@ -112,6 +117,6 @@ Public Class frmPrintPreview
 
     Private Sub frmPrintPreview_Paint(sender As Object, e As PaintEventArgs) Handles MyBase.Paint
         ' The form has no border, so this black outline is its only frame.
-        ControlPaint.DrawBorder(e.Graphics, e.ClipRectangle, Color.Black, ButtonBorderStyle.Solid)
+        ControlPaint.DrawBorder(e.Graphics, Me.ClientRectangle, Color.Black, ButtonBorderStyle.Solid)
     End Sub
 End Class
