@@ -263,7 +263,7 @@ Public Class frmSaveDialog
             For Each s As String In undoMemory(undoMemory.Count - 1)
                 zoh += s & vbCrLf
             Next
-            MessageBox.Show(zoh)
+            System.Diagnostics.Debug.WriteLine(zoh)
             undoMemory.RemoveAt(undoMemory.Count - 1)
 
 
@@ -274,15 +274,18 @@ Public Class frmSaveDialog
         If redoMemory.Count <> 0 Then
             Dim newF As New List(Of String)
 
-            For t As Integer = 0 To redoMemory(0).Count - 1
+            For t As Integer = redoMemory(redoMemory.Count - 1).Count - 1 To 0 Step -1
                 Dim splitPath As String() = redoMemory(redoMemory.Count - 1)(t).Split("\")
                 'finding TreeNode
-                Dim theNode As TreeNode = tvManager.Nodes.Find(splitPath(splitPath.Count - 1).Split("|")(0), True).FirstOrDefault
-                newF.Add(theNode.FullPath & "|" & theNode.Tag)
-                Delete(theNode, True)
+                Dim storedPath As String = redoMemory(redoMemory.Count - 1)(t).Split("|")(0)
+                Dim theNode As TreeNode = tvManager.Nodes.Find(splitPath(splitPath.Count - 1).Split("|")(0), True).FirstOrDefault(Function(n) n.FullPath.Equals(storedPath))
+                If theNode IsNot Nothing Then
+                    newF.Add(theNode.FullPath & "|" & theNode.Tag)
+                    Delete(theNode, True)
+                End If
             Next
             undoMemory.Add(newF)
-            redoMemory.RemoveAt(0)
+            redoMemory.RemoveAt(redoMemory.Count - 1)
         End If
 
     End Sub
@@ -304,6 +307,7 @@ Public Class frmSaveDialog
             IO.Directory.CreateDirectory(pathToDocuments & "\ALP\" & tvManager.SelectedNode.FullPath & "\" & name)
             'after folder is created, add to tvmanager
             Dim newTvNode As New TreeNode(name)
+            newTvNode.Name = name
             newTvNode.Tag = "folder"
             tvManager.SelectedNode.Nodes.Add(newTvNode)
 
@@ -332,8 +336,10 @@ Public Class frmSaveDialog
             Else
                 If Not IO.Directory.Exists(pathToDocuments & "\ALP\" & tvManager.SelectedNode.Parent.FullPath & "\" & newName) Then
                     'here we rename the directory
+                    Dim oldPath As String = tvManager.SelectedNode.FullPath
                     FileIO.FileSystem.RenameDirectory(pathToDocuments & "\ALP\" & tvManager.SelectedNode.FullPath, newName)
                     editManager(newName)
+                    updateUndoPaths(oldPath & "\", tvManager.SelectedNode.FullPath & "\")
                 Else
                     renameErrorRetry()
 
@@ -352,6 +358,16 @@ Public Class frmSaveDialog
             .Name = newname
             .Text = newname
         End With
+    End Sub
+
+    Private Sub updateUndoPaths(oldPrefix As String, newPrefix As String)
+        For Each undoElement As List(Of String) In undoMemory.Concat(redoMemory)
+            For k As Integer = 0 To undoElement.Count - 1
+                If undoElement(k).StartsWith(oldPrefix, StringComparison.Ordinal) Then
+                    undoElement(k) = newPrefix & undoElement(k).Substring(oldPrefix.Length)
+                End If
+            Next
+        Next
     End Sub
 
     Private Sub renameErrorRetry()
@@ -402,6 +418,7 @@ Public Class frmSaveDialog
             If result Or redo Then
                 If NodeToDelete.Nodes.Count <> 0 Then
                     For Each tv As TreeNode In NodeToDelete.Nodes
+                        recordChildren(NodeToDelete.Nodes(0), deleteFile)
                         deleteFile.Add(NodeToDelete.Nodes(0).FullPath & "|" & NodeToDelete.Nodes(0).Tag)
                         NodeToDelete.Nodes(0).Remove()
 
@@ -433,6 +450,13 @@ Public Class frmSaveDialog
         txtFileName.Text = tvManager.SelectedNode.Name
 
     End Sub
+
+    Private Sub recordChildren(node As TreeNode, deleteFile As List(Of String))
+        For Each tv As TreeNode In node.Nodes
+            recordChildren(tv, deleteFile)
+            deleteFile.Add(tv.FullPath & "|" & tv.Tag)
+        Next
+    End Sub
 #End Region
 
     ''' <summary>
@@ -451,7 +475,7 @@ Public Class frmSaveDialog
     ''' The form has no system border, so a black line is drawn instead.
     ''' </summary>
     Private Sub frmSaveDialog_Paint(sender As Object, e As PaintEventArgs) Handles Me.Paint
-        ControlPaint.DrawBorder(e.Graphics, e.ClipRectangle, Color.Black, ButtonBorderStyle.Solid)
+        ControlPaint.DrawBorder(e.Graphics, Me.ClientRectangle, Color.Black, ButtonBorderStyle.Solid)
     End Sub
 
 End Class
