@@ -51,6 +51,6 @@ Public Class frmService
     End Sub
 
     Private Sub frmService_Paint(sender As Object, e As PaintEventArgs) Handles MyBase.Paint
-        ControlPaint.DrawBorder(e.Graphics, e.ClipRectangle, Color.Black, ButtonBorderStyle.Solid)
+        ControlPaint.DrawBorder(e.Graphics, Me.ClientRectangle, Color.Black, ButtonBorderStyle.Solid)
     End Sub
 End Class
