@@ -890,6 +890,7 @@ Public Class frmWizardSt4
             oldValue = nmrStart.Value
 
             If Not initializing Then
+                navToPage(1)
                 clearAll()
                 checkCorrectNumberPages()
                 fillFromPos(nmrAmount.Value, nmrStart.Value - 1)
@@ -909,6 +910,7 @@ Public Class frmWizardSt4
     Private Sub nmrAmount_ValueChanged(sender As Object, e As EventArgs) Handles nmrAmount.ValueChanged
         If Not initializing Then
             checkCorrectNumberPages()
+            navToPage(1)
             clearAll()
             fillFromPos(nmrAmount.Value, nmrStart.Value - 1)
         End If
