@@ -190,8 +190,8 @@ namespace DocumentExport
                 else
                 {
                     string[] splitMethod = meret.Split('X');
-                    double szeless = IniReader.PointsFromCentimeters(float.Parse(splitMethod[0]));
-                    double magassag = IniReader.PointsFromCentimeters(float.Parse(splitMethod[1]));
+                    double szeless = IniReader.PointsFromCentimeters(float.Parse(splitMethod[0], System.Globalization.CultureInfo.InvariantCulture));
+                    double magassag = IniReader.PointsFromCentimeters(float.Parse(splitMethod[1], System.Globalization.CultureInfo.InvariantCulture));
                     // Orientation is applied first, so the custom size is swapped for landscape to
                     // keep width and height matching the page direction.
                     if (WordTextDocum.PageSetup.Orientation == WdOrientation.wdOrientPortrait)
@@ -211,7 +211,7 @@ namespace DocumentExport
                 // the first two.
                 if (margins != StringTable.LookupText34())
                 { 
-                    float[] splitMethod = Array.ConvertAll(margins.Split(','), s => float.Parse(s));
+                    float[] splitMethod = Array.ConvertAll(margins.Split(','), s => float.Parse(s, System.Globalization.CultureInfo.InvariantCulture));
                     if (WordTextDocum.PageSetup.Orientation == WdOrientation.wdOrientPortrait)
                     {
                         WordTextDocum.PageSetup.TopMargin = splitMethod[0];
