@@ -79,7 +79,7 @@ namespace DocumentExport
             int marginLeft = short.Parse(IniReader.ReadIniValue(configpath, StringTable.LookupText23(), StringTable.LookupText72()));
 
             
-            PageOffset marginobj = new PageOffset((CopyMode)marginType, marginTop, marginLeft);
+            PageOffset marginobj = new PageOffset((CopyMode)marginType, marginLeft, marginTop);
             
             
             return PrintImage(filepath, printername, numOfCopys, imagePlaceType, imageOritation, isColor, ratio, copeis, duplex, marginobj);
@@ -103,6 +103,7 @@ namespace DocumentExport
         public ConversionResult PrintImage(string filepath, string printername, short numOfCopys, ExportMode imagePlaceType, DuplexState imageOritation,
             bool isColor, int ratio, int copeis, Duplex duplex, PageOffset margin)
         {
+            System.Drawing.Printing.PrintDocument pd = null;
             try{
                 if (!File.Exists(filepath))
                 {
@@ -115,7 +116,7 @@ namespace DocumentExport
                  this.margin = margin;
                 this.initialSteps = copeis;
 
-                System.Drawing.Printing.PrintDocument pd = new System.Drawing.Printing.PrintDocument();
+                pd = new System.Drawing.Printing.PrintDocument();
                 pd.PrinterSettings.PrinterName = printername;
                 pd.PrinterSettings.Copies = numOfCopys;
                 pd.PrinterSettings.Duplex = duplex;
@@ -182,6 +183,18 @@ namespace DocumentExport
             {
                 return ConversionResult.otherEx;
             }
+            finally
+            {
+                if (pd != null)
+                {
+                    pd.Dispose();
+                }
+                if (printImage != null)
+                {
+                    printImage.Dispose();
+                    printImage = null;
+                }
+            }
         }
         
         /// <summary>
@@ -219,8 +232,8 @@ namespace DocumentExport
                     rectDest.X = margin.GetOffsetX();
                     rectDest.Y = margin.GetOffsetY();
 
-                    // Fits the longer image side to the area and keeps the aspect ratio.
-                    if (sizeX >= sizeY)
+                    // Fits the image to the area and keeps the aspect ratio.
+                    if (sizeX * maxHeight >= sizeY * maxWidth)
                     {
                         rectDest.Width = maxWidth;
                         rectDest.Height = (float)(rectDest.Width * (sizeY / sizeX));
@@ -246,8 +259,9 @@ namespace DocumentExport
                 }
                 else if (placeType == ExportMode.fittopage)
                 {
-                    // Fits the longer side and centres the image along the other axis.
-                    if (sizeX > sizeY)
+                    // Fits the side that reaches the page edge first and centres the image along the
+                    // other axis.
+                    if (sizeX * maxHeight > sizeY * maxWidth)
                     {
                         rectDest.Width = maxWidth;
                         rectDest.Height = (float)(rectDest.Width * ((float)sizeY / (float)sizeX));
@@ -262,10 +276,10 @@ namespace DocumentExport
                 }
                 else if (placeType == ExportMode.actualsize)
                 {
-                    // When the image is larger than the page on its long side, it falls back to
+                    // When the image is larger than the page on either side, it falls back to
                     // fit-to-page by re-entering this handler.
-                    bool first = (sizeX > sizeY && sizeX > maxWidth);
-                    bool second = (sizeX < sizeY && sizeY > maxHeight);
+                    bool first = (sizeX > maxWidth);
+                    bool second = (sizeY > maxHeight);
                     if (first || second)
                     {
                         // Changes the stored mode, so later pages of the same job also use
