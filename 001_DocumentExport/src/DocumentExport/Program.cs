@@ -347,8 +347,8 @@ namespace DocumentExport
                 return 0;
             }else if (opt.ToPdf)
             {
-                // Defaults to Success, so an extension matching no branch reports Success without
-                // writing anything.
+                // Defaults to Success, and an extension matching no branch reports wrongFileType
+                // without writing anything.
                 ConversionResult rst = ConversionResult.Success;
 
                 string filetype= Path.GetExtension(opt.InfilePath).ToLower();
@@ -365,6 +365,10 @@ namespace DocumentExport
                     // Passing 1 selects the export overload of batchPrintExcel rather than
                     // printing.
                     rst = SpreadsheetPrinter.batchPrintExcel(opt.InfilePath, opt.OutfilePath, 1, opt.Password);
+                }
+                else
+                {
+                    rst = ConversionResult.wrongFileType;
                 }
                 
                 PrintToConsole(rst);
