@@ -15,20 +15,22 @@ namespace DalneNo
             documentsDir = documentsDir + "\\";
 
             string todayDateString = DateTime.Today.ToString("yyyy-MM-dd");
+            RegistryKey regKey = null;
+            RegistryKey prtKey = null;
 
             try
             {
                 // Opened writable so the printer subkey can be created and its values set.
-                RegistryKey regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE", true);
+                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE", true);
                 if (regKey != null)
                 {
                     // Try to open printer key
-                    RegistryKey prtKey = regKey.OpenSubKey("Evriza PDF Creator (Printer)", true);
+                    prtKey = regKey.OpenSubKey("Evriza PDF Creator (Printer)", true);
 
                     // Create Registry Key
                     if (prtKey == null)
                     {
-                        regKey.CreateSubKey("Evriza PDF Creator (Printer)");
+                        using (regKey.CreateSubKey("Evriza PDF Creator (Printer)")) { }
                         prtKey = regKey.OpenSubKey("Evriza PDF Creator (Printer)", true);
                         if (prtKey == null)
                         {
@@ -37,6 +39,7 @@ namespace DalneNo
                     }
 
                     // Open key again to verfiy it has been successfully created
+                    regKey.Close();
                     regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE", true);
                     // Failures here and below only show a message; execution continues, and a null
                     // key then throws at its next use.
@@ -46,6 +49,10 @@ namespace DalneNo
                     }
 
                     // Open PDFCreator Key for editting
+                    if (prtKey != null)
+                    {
+                        prtKey.Close();
+                    }
                     prtKey = regKey.OpenSubKey("Evriza PDF Creator (Printer)", true);
                     if (prtKey == null)
                     {
@@ -94,6 +101,17 @@ namespace DalneNo
                     System.Windows.Forms.MessageBox.Show(exp.Data.ToString() + " " + exp.Message);
                 }
                 throw;
+            }
+            finally
+            {
+                if (prtKey != null)
+                {
+                    prtKey.Close();
+                }
+                if (regKey != null)
+                {
+                    regKey.Close();
+                }
             }
         }
     }
