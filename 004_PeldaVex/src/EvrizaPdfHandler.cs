@@ -402,10 +402,15 @@ namespace PeldaVex
                         // false, PrintOut returns only when Word has finished printing.
                         string strActivePrinter = wordApplication.ActivePrinter;
 
-                        wordApplication.ActivePrinter = EvrizaConstants.EvrizaPrinter;
-                        wordApplication.PrintOut(false);
-
-                        wordApplication.ActivePrinter = strActivePrinter;
+                        try
+                        {
+                            wordApplication.ActivePrinter = EvrizaConstants.EvrizaPrinter;
+                            wordApplication.PrintOut(false);
+                        }
+                        finally
+                        {
+                            wordApplication.ActivePrinter = strActivePrinter;
+                        }
 
                     }
                     else if (_officeTypeObj == OfficeTypes.Excel)
@@ -565,12 +570,14 @@ namespace PeldaVex
                     startCommand.WorkingDirectory = strTmpFolderPath;
                     startCommand.WindowStyle = ProcessWindowStyle.Hidden;
                     startCommand.CreateNoWindow = true;
-                    Process killCommand = new Process();
-                    killCommand.StartInfo = startCommand;
-                    killCommand.Start();
-                    // Blocks the calling thread until evriza.exe exits. The restore in the
-                    // caller's finally depends on this wait.
-                    killCommand.WaitForExit();
+                    using (Process killCommand = new Process())
+                    {
+                        killCommand.StartInfo = startCommand;
+                        killCommand.Start();
+                        // Blocks the calling thread until evriza.exe exits. The restore in the
+                        // caller's finally depends on this wait.
+                        killCommand.WaitForExit();
+                    }
                     return true;
                 }
                 else
