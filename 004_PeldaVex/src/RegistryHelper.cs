@@ -13,7 +13,7 @@ namespace PeldaVex
             T t = default(T);
             try
             {
-                RegistryKey k = baseKeyName.OpenSubKey(subKeyName);
+                using (RegistryKey k = baseKeyName.OpenSubKey(subKeyName))
                 if (k != null)
                 {
                     // A stored value of another type, such as a DWORD read as string, fails the
@@ -36,7 +36,7 @@ namespace PeldaVex
         {
             try
             {
-                RegistryKey rk = baseKeyName.CreateSubKey(subKeyName);
+                using (RegistryKey rk = baseKeyName.CreateSubKey(subKeyName))
                 if (rk != null)
                     rk.SetValue(keyName, value);
             }
