@@ -53,9 +53,10 @@ namespace Sync.Common
 		}
 		public static byte[] CalcSha1(int size, byte seed)
 		{
-			var sha1 = System.Security.Cryptography.SHA1.Create ();
-			var data = XBufferKit.MakeData ( size, seed );
-			return sha1.ComputeHash (data, 0, size);
+			using (var sha1 = System.Security.Cryptography.SHA1.Create ()) {
+				var data = XBufferKit.MakeData ( size, seed );
+				return sha1.ComputeHash (data, 0, size);
+			}
 		}
 		public static string CalcSha1String(int size, byte seed)
 		{
@@ -135,8 +136,8 @@ namespace Sync.Common
 		/// </summary>
 		public static byte[] ToSha1(this Stream stream)
 		{
-			var s = SHA1.Create ();
-			return s.ComputeHash (stream);
+			using (var s = SHA1.Create ())
+				return s.ComputeHash (stream);
 		}
 		public static byte[] ToSha1( this Stream stream, SHA1 sha1 )
 		{
@@ -166,8 +167,8 @@ namespace Sync.Common
 
 		public static byte[] ToSha1(this byte[] data)
 		{
-			var s = SHA1.Create ();
-			return s.ComputeHash ( data, 0, data.Length );
+			using (var s = SHA1.Create ())
+				return s.ComputeHash ( data, 0, data.Length );
 		}
 		public static byte[] ToSha1( this byte[] data, SHA1 sha1 )
 		{
@@ -186,8 +187,8 @@ namespace Sync.Common
 
 		public static byte[] ToSha1( this string str)
 		{
-			var s = CreateSHA1 ();
-			return ToSha1 (str, s);
+			using (var s = CreateSHA1 ())
+				return ToSha1 (str, s);
 		}
 		public static byte[] ToSha1( this string str, SHA1 sha1)
 		{
