@@ -70,6 +70,8 @@ namespace Sync.Common.IPC.Jstp.Sockets
             }
             catch (Exception e)
             {
+                if (m_pipe != null)
+                    m_pipe.Close();
                 m_pipe = null;
 				Log.w(e, "[Jstp] Connect {0} : {1} Failed", this.Name, this.Port);
                 return false;
