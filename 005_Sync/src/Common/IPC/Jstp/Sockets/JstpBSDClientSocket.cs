@@ -45,7 +45,7 @@ namespace Sync.Common.IPC.Jstp.Sockets
 				Log.ad("Jstp", " Send {0} To {1} : {2}", data, this.Name, this.Port);
                 byte[] buffer = Encoding.UTF8.GetBytes(data);
                 // Closing right after sending marks the end of the message, because the server
-                // reads until the connection ends or a short chunk arrives.
+                // reads until the connection ends.
                 m_pipe.Send(buffer, buffer.Length, SocketFlags.None);
                 m_pipe.Close();
                 m_pipe = null;

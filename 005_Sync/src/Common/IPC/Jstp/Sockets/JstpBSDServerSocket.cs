@@ -68,24 +68,22 @@ namespace Sync.Common.IPC.Jstp.Sockets
     		m_socket.BeginAcceptTcpClient((ar) =>
     		{
     			TcpListener listener = ar.AsyncState as TcpListener;
+    			TcpClient client = null;
     			try
     			{
-    				TcpClient client = listener.EndAcceptTcpClient(ar);
+    				client = listener.EndAcceptTcpClient(ar);
     				var buffer = new List<byte>();
     				//每次只能接收1024个字节
     				for (;;)
     				{
     					byte[] bytes = new byte[MAX_LENGTH];
     					int recieveLen = client.GetStream().Read(bytes, 0, MAX_LENGTH);
-    					// A read shorter than 1024 bytes ends the message. A read of 0 bytes means
-    					// the client closed. A message that splits into short TCP reads is cut off
-    					// early.
-    					if (recieveLen < MAX_LENGTH)
+    					// A read of 0 bytes means the client closed, which ends the message.
+    					if (recieveLen == 0)
     					{
-    						buffer.AddRange(bytes.Take(recieveLen));
     						break;
     					}
-    					buffer.AddRange(bytes);
+    					buffer.AddRange(bytes.Take(recieveLen));
     				}
     				byte[] recieveMsg = buffer.ToArray();
     				m_receive = Encoding.UTF8.GetString(recieveMsg);
@@ -93,6 +91,13 @@ namespace Sync.Common.IPC.Jstp.Sockets
     			catch(Exception e)
     			{
     				Log.e("[server receive message failed]: {0}", e.ToString());
+    			}
+    			finally
+    			{
+    				if (client != null)
+    				{
+    					client.Close();
+    				}
     			}
     			// Set even after an error, so the waiting Receive always returns.
     			m_evt.Set();
