@@ -74,9 +74,8 @@ namespace Sync.Common.Test
         /// </summary>
         public static void ContainsKey<T>(IDictionary<string, T> dict, string key, bool lowerCase, string message, params object[] args)
         {
-            // "no detail" is passed as the detail text, and args fill the placeholders in that
-            // detail format, not in message.
-            Debug.Assert(dict.ContainsKey(lowerCase ? key.ToLowerInvariant() : key), message, "no detail", args);
+            // args fill the placeholders in message before it is passed on.
+            Debug.Assert(dict.ContainsKey(lowerCase ? key.ToLowerInvariant() : key), string.Format(message, args));
         }
 
         public static void ContainsKey<T>(IDictionary<string, T> dict, string key, bool lowerCase, string message)
@@ -91,7 +90,7 @@ namespace Sync.Common.Test
 
         public static void NotContainsKey<T>(IDictionary<string, T> dict, string key, bool lowerCase, string message, params object[] args)
         {
-            Debug.Assert(!dict.ContainsKey(lowerCase ? key.ToLowerInvariant() : key), message, "no detail", args);
+            Debug.Assert(!dict.ContainsKey(lowerCase ? key.ToLowerInvariant() : key), string.Format(message, args));
         }
 
         public static void NotContainsKey<T>(IDictionary<string, T> dict, string key, bool lowerCase, string message)
@@ -106,7 +105,7 @@ namespace Sync.Common.Test
 
         public static void ContainsKey<TKey, TValue>(IDictionary<TKey, TValue> dict, TKey key, string message, params object[] args)
         {
-            Debug.Assert(dict.ContainsKey(key), message, "no detail", args);
+            Debug.Assert(dict.ContainsKey(key), string.Format(message, args));
         }
 
         public static void ContainsKey<TKey, TValue>(IDictionary<TKey, TValue> dict, TKey key, string message)
@@ -121,7 +120,7 @@ namespace Sync.Common.Test
 
         public static void NotContainsKey<TKey, TValue>(IDictionary<TKey, TValue> dict, TKey key, string message, params object[] args)
         {
-            Debug.Assert(!dict.ContainsKey(key), message, "no detail", args);
+            Debug.Assert(!dict.ContainsKey(key), string.Format(message, args));
         }
 
         public static void NotContainsKey<TKey, TValue>(IDictionary<TKey, TValue> dict, TKey key, string message)
@@ -142,7 +141,7 @@ namespace Sync.Common.Test
         /// </summary>
         public static void ArrayEquals(byte[] expected, int expectedOffset, byte[] actual, int actualOffset, int count, string message, params object[] args)
         {
-            Debug.Assert(XBufferKit.ArrayEquals(expected, expectedOffset, actual, actualOffset, count), message, "no detail", args);
+            Debug.Assert(XBufferKit.ArrayEquals(expected, expectedOffset, actual, actualOffset, count), string.Format(message, args));
         }
 
         public static void ArrayEquals(byte[] expected, int expectedOffset, byte[] actual, int actualOffset, int count, string message)
@@ -163,7 +162,7 @@ namespace Sync.Common.Test
         /// </summary>
         public static void VerifyData(Stream stream, int size, byte seed, string message, params object[] args)
         {
-            Debug.Assert(XBufferKit.VerifyData(stream, size, seed), message, "no detail", args);
+            Debug.Assert(XBufferKit.VerifyData(stream, size, seed), string.Format(message, args));
         }
 
         public static void VerifyData(Stream stream, int size, byte seed, string message)
@@ -178,7 +177,7 @@ namespace Sync.Common.Test
 
         public static void VerifyData(byte[] data, int offset, int size, byte seed, string message, params object[] args)
         {
-            Debug.Assert(XBufferKit.VerifyData(data, offset, size, seed), message, "no detail", args);
+            Debug.Assert(XBufferKit.VerifyData(data, offset, size, seed), string.Format(message, args));
         }
 
         public static void VerifyData(byte[] data, int offset, int size, byte seed, string message)
@@ -200,7 +199,7 @@ namespace Sync.Common.Test
         /// </summary>
         public static void AreEqual(string expected, string actual, bool ignoreCase, string message, params object[] args)
         {
-            Debug.Assert(string.Compare(expected, actual, ignoreCase) == 0, message, "no detail", args);
+            Debug.Assert(string.Compare(expected, actual, ignoreCase) == 0, string.Format(message, args));
         }
 
         public static void AreEqual(string expected, string actual, bool ignoreCase, string message)
@@ -223,7 +222,7 @@ namespace Sync.Common.Test
 
         public static void AreNotEqual(string expected, string actual, bool ignoreCase, string message, params object[] args)
         {
-            Debug.Assert(string.Compare(expected, actual, ignoreCase) != 0, message, "no detail", args);
+            Debug.Assert(string.Compare(expected, actual, ignoreCase) != 0, string.Format(message, args));
         }
 
         public static void AreNotEqual(string expected, string actual, bool ignoreCase, string message)
@@ -241,7 +240,7 @@ namespace Sync.Common.Test
 
         public static void IsTrue(bool conditions, string message, params object[] args)
         {
-            Debug.Assert(conditions, message, "no detail", args);
+            Debug.Assert(conditions, string.Format(message, args));
         }
 
         public static void IsTrue(bool conditions, string message)
@@ -259,7 +258,7 @@ namespace Sync.Common.Test
 
         public static void IsFalse(bool conditions, string message, params object[] args)
         {
-            Debug.Assert(!conditions, message, "no detail", args);
+            Debug.Assert(!conditions, string.Format(message, args));
         }
 
         public static void IsFalse(bool conditions, string message)
@@ -277,7 +276,7 @@ namespace Sync.Common.Test
 
         public static void IsNull(object value, string message, params object[] args)
         {
-            Debug.Assert(value == null, message, "no detail", args);
+            Debug.Assert(value == null, string.Format(message, args));
         }
 
         public static void IsNull(object value, string message)
@@ -295,7 +294,7 @@ namespace Sync.Common.Test
 
         public static void IsNotNull(object value, string message, params object[] args)
         {
-            Debug.Assert(value != null, message, "no detail", args);
+            Debug.Assert(value != null, string.Format(message, args));
         }
 
         public static void IsNotNull(object value, string message)
@@ -317,7 +316,7 @@ namespace Sync.Common.Test
         /// </summary>
         public static void Fail(string message, params object[] args)
         {
-            Debug.Assert(false, message, "no detail", args);
+            Debug.Assert(false, string.Format(message, args));
         }
 
         public static void Fail(string message)
