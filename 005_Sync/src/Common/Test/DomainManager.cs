@@ -49,12 +49,12 @@ namespace Sync.Common.Test
         /// </summary>
         public void Init(XmlElement e)
         {
-            string dir = e.GetAttribute("dir");
-            string name = e.GetAttribute("name");
-            string asm = e.GetAttribute("asm");
+            string dir = e.HasAttribute("dir") ? e.GetAttribute("dir") : null;
+            string name = e.HasAttribute("name") ? e.GetAttribute("name") : null;
+            string asm = e.HasAttribute("asm") ? e.GetAttribute("asm") : null;
             List<Item> list = new List<Item>();
             var libsEle = e.SelectSingleNode("libraries") as XmlElement;
-            string basePath = MakePath(libsEle.GetAttribute("path"));
+            string basePath = MakePath(libsEle.HasAttribute("path") ? libsEle.GetAttribute("path") : null);
             // init libraries
             foreach (var libObj in libsEle.ChildNodes)
             {
