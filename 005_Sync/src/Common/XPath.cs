@@ -86,10 +86,10 @@ namespace Sync.Common
 			string p = parent.Replace('\\', '/').TrimEnd('/').ToLowerInvariant();
 			string c = child.Replace('\\', '/').TrimEnd('/').ToLowerInvariant();
 
-			// Lengths and the boundary char come from the raw strings, so trailing or back slashes
-			// can shift the index.
-			if(parent.Length < child.Length && c.IndexOf(p) == 0)
-				return parent == "/" || child[parent.Length] == '/';
+			// Lengths and the boundary char come from the normalised strings, so trailing or back
+			// slashes do not shift the index.
+			if(p.Length < c.Length && c.IndexOf(p) == 0)
+				return p.Length == 0 || c[p.Length] == '/';
 
 			return false;
 		}
