@@ -50,7 +50,7 @@ namespace Sync.Common
 
         public bool IsKnown()
         {
-            return Stat == null && Message == null;
+            return Stat != null || Message != null;
         }
 
         public bool TryPut(string key, object data)
