@@ -36,16 +36,18 @@ namespace Sync.Common
 
 		/// <summary>
 		/// Hashes generated data of the given length instead of a file; pos advances by every
-		/// requested count.
+		/// returned count.
 		/// </summary>
 		public static byte[] Calc(byte seed, int length, int partSize, byte[] empty)
 		{
 			int pos = 0;
 			ReadFileDelegate ondelegate = delegate(byte[] b, int o, int c)
 			{
-				XBufferKit.MakeData(b, o, c, (byte)pos);
-				pos += c;
-				return c;
+				int n = Math.Min(c, length - pos);
+				if (n <= 0) return 0;
+				XBufferKit.MakeData(b, o, n, (byte)(seed + pos));
+				pos += n;
+				return n;
 			};
 			return XStor.Calc(length, partSize, ondelegate, empty);
 		}
@@ -57,7 +59,7 @@ namespace Sync.Common
 		public static byte[] Calc(long length, int partSize, ReadFileDelegate onRead, byte[] empty)
 		{
 			byte[] buffer = new byte[partSize];
-			SHA1 sha1 = XCrypt.CreateSHA1();
+			using (SHA1 sha1 = XCrypt.CreateSHA1())
 
 			using (MemoryStream ms = new MemoryStream())
 			{
@@ -91,8 +93,8 @@ namespace Sync.Common
 		{
 			int hashCount = 0; //item count of content.hash
 
-			SHA1 sha1 = XCrypt.CreateSHA1();
 			byte[] buffer = new byte[partSize];
+			using (SHA1 sha1 = XCrypt.CreateSHA1())
 			while (true)
 			{
 				int cc = onRead(buffer, 0, partSize);
