@@ -66,7 +66,7 @@ namespace Sync.Common
 			{
 				DateTime dt;
 				// 10000 ticks per ms
-				long ticks = (value * 10000) + m_baseTicks;
+				long ticks = checked((value * 10000) + m_baseTicks);
 				// Too large as milliseconds, so the value is read as plain ticks instead.
 				if (ticks > DateTime.MaxValue.Ticks)
 				{
