@@ -173,7 +173,8 @@ namespace Sync.Common
 			string scheme = uri.Substring(0, sepIndex);
 			XSchema sch = XSchema.Parse(scheme);
 			// The path keeps its leading separator, so "disk:5/a/b" gives path "/a/b".
-			string path = uri.Substring(sepIndex);
+			// Any other separator is dropped, so "disk:5|/a/b" with '|' also gives "/a/b".
+			string path = sep == '/' ? uri.Substring(sepIndex) : uri.Substring(sepIndex + 1);
 			return Create(sch, path);
 		}
 
