@@ -151,6 +151,8 @@ namespace Sync.Common
                 foreach (var subchild in e.ChildNodes)
                 {
                     XmlElement sub = subchild as XmlElement;
+                    if (sub == null)
+                        continue;
                     var nodesub = parse(sub, node, data);
                     pars.Push(Tuple.Create(sub, nodesub));
                 }
@@ -193,6 +195,8 @@ namespace Sync.Common
                 foreach (var subchild in e.ChildNodes)
                 {
                     XmlElement sub = subchild as XmlElement;
+                    if (sub == null)
+                        continue;
                     TNode child;
                     
                     if(!com.Compare(sub, out child))
