@@ -129,6 +129,10 @@ namespace Sync.IPC.Jstp
 			}
 			finally{
 				cnn.Close( wait );
+				if ( !wait ) {
+					JstpConnection removed;
+					Connections.TryRemove( cnn.Id, out removed );
+				}
 				Log.ad( "Jstp", " Inovke {0} Closed to {1}", action, host  );
 			}
 		}
@@ -156,6 +160,8 @@ namespace Sync.IPC.Jstp
 			finally{
 				Log.ad( "Jstp", " Output {0} Close to {1}", id, host );
 				cnn.Close ( false );
+				JstpConnection removed;
+				Connections.TryRemove( cnn.Id, out removed );
 			}
 
 		}
@@ -183,6 +189,10 @@ namespace Sync.IPC.Jstp
 			}
 			finally{
 				cnn.Close( wait );
+				if ( !wait ) {
+					JstpConnection removed;
+					Connections.TryRemove( cnn.Id, out removed );
+				}
 				Log.ad( "Jstp", " Inovke {0} Closed to {1}", action, host  );
 			}
 		}
@@ -201,12 +211,14 @@ namespace Sync.IPC.Jstp
 				else {
 					Log.ad( "Jstp", " Over {0} skeep.", cnn.Id );
 				}
-				// The removal runs whether or not the over message was sent.
-				Connections.TryRemove( cnn.Id, out cnn);
 			}
 			catch(Exception ex)
 			{
 				Log.e( ex, "[Jstp] Over {0} failed.", cnn.Id );
+			}
+			finally{
+				// The removal runs whether or not the over message was sent.
+				Connections.TryRemove( cnn.Id, out cnn);
 			}
 		}
 
@@ -288,12 +300,18 @@ namespace Sync.IPC.Jstp
 		public JstpConnection Connect(string id, string host, int timeout)
 		{
 			var cnn = JstpFactory.CreateConnection ( this, id, host, Type );
-			var ret = cnn.Connect ( timeout );
-			G.Verify( ret, "JSTP_ERR_CONNECTION_TIMEOUT" );
-			// The id must not already be registered; reusing an id that is still open fails with
-			// JSTP_ERR_CONNECTION_EXISTS.
-			ret = Connections.TryAdd ( cnn.Id, cnn );
-			G.Verify ( ret, "JSTP_ERR_CONNECTION_EXISTS" );
+			try{
+				var ret = cnn.Connect ( timeout );
+				G.Verify( ret, "JSTP_ERR_CONNECTION_TIMEOUT" );
+				// The id must not already be registered; reusing an id that is still open fails with
+				// JSTP_ERR_CONNECTION_EXISTS.
+				ret = Connections.TryAdd ( cnn.Id, cnn );
+				G.Verify ( ret, "JSTP_ERR_CONNECTION_EXISTS" );
+			}
+			catch {
+				cnn.Close( false );
+				throw;
+			}
 			return cnn;
 		}
 		private void WaitResponse(JstpConnection cnn, int timeout)
