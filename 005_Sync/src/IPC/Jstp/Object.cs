@@ -1,3 +1,4 @@
+using System;
 using System.Collections.Generic;
 using System.Threading;
 using Nano.Ext;
@@ -25,6 +26,7 @@ namespace Sync.IPC.Jstp
 		public delegate void Callback(JstpResponse resp);
 		internal JstpRequest( string local, string host, string path ) 
 		{
+			Id = Guid.NewGuid ().ToString ();
 			Host = host;
 			Path = path;
 			Local = local;
