@@ -47,6 +47,8 @@ namespace Sync.IPC.Jstp.Pipes
 			catch(Exception ex){
 				// After a failed connect the pipe is dropped, so a retry starts with a fresh
 				// stream.
+				if ( m_pipe != null)
+					m_pipe.Dispose ();
 				m_pipe = null;
 				Log.w( ex,  "[Jstp] Connect {0} Failed", Name );
 				return false;
