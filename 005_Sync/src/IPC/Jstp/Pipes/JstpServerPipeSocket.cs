@@ -55,6 +55,7 @@ namespace Sync.IPC.Jstp.Pipes
 			// Blocks with no timeout; it returns once a client connects or the pipe is disposed,
 			// which makes EndWaitForConnection throw.
 			evt.WaitOne ();
+			evt.Close ();
 			G.Verify ( ret );
 		}
 		protected override void OnClose()
