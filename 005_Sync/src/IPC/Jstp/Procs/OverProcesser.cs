@@ -11,7 +11,8 @@ namespace Sync.IPC.Jstp.Procs
 		private string ProcId;
 		public OverProcesser(JstpHost host, JNode data) : base(host, data)
 		{
-			// From is never assigned, so Over always receives null.
+			// From identifies the sender that ends the connection.
+			From = (string)data ["from"];
 			ProcId = (string)data ["id"];
 		}
 		protected override XResult OnExecute()
