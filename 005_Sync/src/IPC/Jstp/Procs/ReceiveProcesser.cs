@@ -39,7 +39,7 @@ namespace Sync.IPC.Jstp.Procs
 				var msg = L.Get ("JSTP_ERR_SERVER_QUIT");
 				var resp = Host.MakeResponse (Id, "JSTP_ERR_SERVER_QUIT", "", msg, false, null );
 				var conn = Host.GetConnection ( Id );
-				conn.Receive ( Data );
+				conn.Receive ( resp );
 			}
 			catch ( Exception ex ) {
 				Log.e( ex, "[Jstp] Abort Receive {0} failed", Id);
