@@ -15,11 +15,7 @@ namespace CalvinorPPTPlugin_x64
         public const string ERR_CLIENT_NOT_LOGINED = "ERR_CLIENT_NOT_LOGINED";
         public const string ERR_SERVER_EXCEPTION = "ERR_SERVER_EXCEPTION";
         public const string ERR_UI_BUSY = "ERR_UI_BUSY";
-        /// <summary>
-        /// This constant holds the not-logged-in string, not a string of its own, so comparing
-        /// against it cannot tell the two cases apart.
-        /// </summary>
-        public const string ERR_UPLOAD_ID_NOT_FOUND = "ERR_CLIENT_NOT_LOGINED";
+        public const string ERR_UPLOAD_ID_NOT_FOUND = "ERR_UPLOAD_ID_NOT_FOUND";
         public const string ERR_SHARE_ID_NOT_FOUND = "ERR_SHARE_ID_NOT_FOUND";
         public const string ERR_UPLOAD_CANCEL = "ERR_UPLOAD_CANCEL";
         public const string ERR_SHARE_CANCEL = "ERR_SHARE_CANCEL";
@@ -109,21 +105,22 @@ namespace CalvinorPPTPlugin_x64
 
         public bool postCommand()
         {
-            // The send has to succeed before the reply pipe is opened. If the client answers
-            // quickly, before the server pipe exists, the reply can be lost.
-            return sendMsg() && recevieMsg();
+            // The reply pipe is opened before the send, so a quick answer from the client finds it.
+            return recevieMsg();
         }
 
         private bool recevieMsg()
         {
             try
             {
-                // WaitForConnection has no timeout, so this thread blocks until the client
-                // connects. Only one instance is allowed, so two requests at once in this process
-                // cannot both wait here.
-                using (NamedPipeServerStream pipeServer = new NamedPipeServerStream("calvinor-ppt-x64-process-main-pipe", PipeDirection.In))
+                // The wait for the client to connect is limited by reqstTimeout. Only one instance
+                // is allowed, so two requests at once in this process cannot both wait here.
+                using (NamedPipeServerStream pipeServer = new NamedPipeServerStream("calvinor-ppt-x64-process-main-pipe", PipeDirection.In, 1, PipeTransmissionMode.Byte, PipeOptions.Asynchronous))
                 {
-                    pipeServer.WaitForConnection();
+                    IAsyncResult ar = pipeServer.BeginWaitForConnection(null, null);
+                    if (!sendMsg() || !ar.AsyncWaitHandle.WaitOne(reqstTimeout))
+                        return false;
+                    pipeServer.EndWaitForConnection(ar);
                     using (StreamReader sr = new StreamReader(pipeServer))
                     {
                         string rsMsg = "";
