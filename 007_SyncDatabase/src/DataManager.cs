@@ -30,19 +30,23 @@ namespace Sync.Database
         }
         /// <summary>
         /// Blocks the caller until the worker has run the command, but only when the command is
-        /// Waitable. A second call made before the worker takes the first command overwrites
-        /// Current, and the first command is then never run.
+        /// Waitable. A second call made before the worker takes the first command waits until
+        /// the slot is free.
         /// </summary>
         public void AddCommand(DataCommand cmd)
         {
             lock(m_cmdMetux)
             {
+                while (Current != null && !IsQuit && m_thread != null)
+                {
+                    Monitor.Wait(m_cmdMetux);
+                }
                 G.Verify(! IsQuit, "LERR_LOOPER_QUITED");
 
                 // A command whose What is 0 tells the worker to quit. A new DataCommand has What
                 // 0, so Stop passes an empty one.
                 Current = cmd;
-                Monitor.Pulse(m_cmdMetux);
+                Monitor.PulseAll(m_cmdMetux);
             }
 
             cmd.Wait();
@@ -81,12 +85,14 @@ namespace Sync.Database
                         // a new DataCommand has Waitable false. Any AddCommand after this fails
                         // Verify.
                         IsQuit = true;
+                        Monitor.PulseAll(m_cmdMetux);
                         return;
                     }
 
                     msg = Current;
                     Dispatch(Current);
                     Current = null;
+                    Monitor.PulseAll(m_cmdMetux);
                 }
 
                 msg.NotifyAll();
@@ -169,14 +175,16 @@ namespace Sync.Database
         /// </summary>
         private MainStore ObtainMainStore(string dir)
         {
+            MainStore ms = null;
             try
             {
-                MainStore ms = LoadMainStore(dir);
+                ms = LoadMainStore(dir);
                 G.Verify(ms.Stat);
                 return ms;
             }
             catch(Exception err)
             {
+                ms?.Dispose();
                 Log.w(err, "[Data] Obtain Main Store {0}", dir);
                 return CreateMainStore(dir);
             }
