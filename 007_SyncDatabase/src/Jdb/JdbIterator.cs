@@ -28,8 +28,7 @@ namespace Sync.Database.Jdb
 
         public string Key()
         {
-            // Strips the set prefix. A key from another set is returned whole, which can happen
-            // after Seek.
+            // Strips the set prefix. A key from another set is returned whole.
             return S(m_it.Key());
         }
 
@@ -96,9 +95,14 @@ namespace Sync.Database.Jdb
 
         public void Seek(Slice target)
         {
-            // Only the target is prefixed. The landing key is not checked, so it may belong to the
-            // next set.
+            // Only the target is prefixed. Keys of other sets after the landing point are skipped.
             m_it.Seek(K(target));
+            while (m_it.Valid())
+            {
+                Slice key = m_it.Key();
+                if (null != KM(key)) break;
+                m_it.Next();
+            }
         }
 
         private string K(Slice key)
