@@ -98,7 +98,7 @@ namespace Sync.Database.Xml.Impls
 
         /// <summary>
         /// Renames and moves the item to the folder part of path. On a name clash it returns false,
-        /// but item.Name has already been changed to the new file name.
+        /// and item.Name is set back to the old name.
         /// </summary>
         public bool MoveTo(long id, string path)
         {
@@ -111,7 +111,17 @@ namespace Sync.Database.Xml.Impls
             var oldName = item.Name;
             item.Name = XPath.GetFileName(path);
 
-            return InternalTryAddChild(parent, item, oldName);
+            var moved = false;
+            try
+            {
+                moved = InternalTryAddChild(parent, item, oldName);
+            }
+            finally
+            {
+                if (!moved)
+                    item.Name = oldName;
+            }
+            return moved;
         }
 
         public bool TryAddChild(LtrMeta.Item parent, LtrMeta.Item it)
