@@ -16,10 +16,18 @@ namespace Sync.Database.Xml.Parsers
             // that Load reads.
             string path = XPath.Combine(dir, "~$ltr.db");
             XmlWriter xw = Nano.Xml.XmlKit.CreateXmlWriter(path);
-            xw.WriteStartDocument();
-            Save(ltr, xw);
-            xw.WriteEndDocument();
-            xw.Close();
+            try
+            {
+                xw.WriteStartDocument();
+                xw.WriteStartElement("tree");
+                Save(ltr, xw);
+                xw.WriteEndElement();
+                xw.WriteEndDocument();
+            }
+            finally
+            {
+                xw.Close();
+            }
         }
         public static void Save(MLtrSet ltr, XmlWriter xmlw)
         {
