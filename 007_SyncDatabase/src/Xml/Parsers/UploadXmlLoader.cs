@@ -75,8 +75,8 @@ namespace Sync.Database.Xml.Parsers {
       p.Index = int.Parse(e.GetAttribute("index"));
       var sha1 = e.GetAttribute("sha1");
       // The saver omits "sha1" when there is no hash, and GetAttribute then returns an empty
-      // string, which decodes to an empty array rather than null.
-      if (sha1 != null && sha1.Trim() != null) p.Sha1 = System.Convert.FromBase64String(sha1);
+      // string; only a present attribute is decoded, so a missing hash leaves Sha1 null.
+      if (e.HasAttribute("sha1")) p.Sha1 = System.Convert.FromBase64String(sha1);
       p.Size = int.Parse(e.GetAttribute("size"));
       p.Range = XRange.Parse(e.GetAttribute("range"));
       p.CommitId = e.GetAttribute("cmtid");
