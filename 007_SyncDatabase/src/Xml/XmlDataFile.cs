@@ -69,8 +69,8 @@ namespace Sync.Database.Xml
         }
 		/// <summary>
 		/// The held stream must be closed before ReplaceFile, or the swap fails on the open handle.
-		/// The finally block reopens the file and removes the backup whether or not the swap
-		/// succeeded.
+		/// The finally block reopens the file; the backup is removed only after a successful
+		/// swap.
 		/// </summary>
 		public void Flush()
 		{
@@ -83,15 +83,16 @@ namespace Sync.Database.Xml
 			    {
 			    	Close();
 		    		XPath.ReplaceFile(cache, Path, bk);
+		    		XPath.DeleteFile(bk);
 			    }
 			    catch (Exception e)
 			    {
 			        Log.w(e, "Flush Data File{0}", cache, Path);
+			        throw;
 			    }
                 finally
                 {
                     Open();
-                    XPath.DeleteFile(bk);
                 }
             }
 		}
@@ -168,10 +169,10 @@ namespace Sync.Database.Xml
             {
                 var xml = StoreFactory.Instance.LoadXml("sync", Path);
                 // Opening without create requires the document to be registered already. Opening
-                // with create re-registers an empty string, and RegisterXml throws if the key
-                // already exists.
+                // with create registers an empty string only when the document is missing, since
+                // RegisterXml throws if the key already exists.
                 G.Verify(create || xml != null, "ERR_FILE_NOT_FOUND");
-                if (create)
+                if (create && xml == null)
                     StoreFactory.Instance.RegisterXml("sync", Path, "");
             }
             catch(Exception err)
@@ -203,6 +204,7 @@ namespace Sync.Database.Xml
                 StoreFactory.Instance.RemoveXml("sync", Path);
                 StoreFactory.Instance.RegisterXml("sync", Path, reader.ReadToEnd());
             }
+            m_cache = null;
         }
 
         public XmlDocument OpenDocument()
