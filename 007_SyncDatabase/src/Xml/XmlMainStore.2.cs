@@ -110,8 +110,8 @@ namespace Sync.Database.Xml
         }
         /// <summary>
         /// Writes to the cache writer first and only calls db.Flush after the whole document closed
-        /// cleanly; on failure the writer is closed and the error only logged, so Stat in Persist
-        /// stays OK.
+        /// cleanly; on failure the writer is closed, the error logged and rethrown, so Persist
+        /// records it in Stat.
         /// </summary>
         public static void Dump(DataManager dm, XmlMainStore store, IXmlDataFile db)
         {
@@ -132,6 +132,7 @@ namespace Sync.Database.Xml
                 {
                     Log.w(e, "Dump MainStore");
                     xmlw.Close();
+                    throw;
                 }
             }
         }
