@@ -63,6 +63,7 @@ namespace Sync.Database.Xml
             catch (Exception err)
             {
                 Log.w(err, "Persist");
+                Stat = XResult.Parse(err);
             }
         }
         public override void Close()
@@ -108,7 +109,7 @@ namespace Sync.Database.Xml
         }
 
         /// <summary>
-        /// Any error inside the write is logged and swallowed, so Persist callers cannot tell
+        /// Any error inside the write is logged and rethrown, so callers can record
         /// whether the save reached disk.
         /// </summary>
         internal static void Dump(DataManager dm, XmlMainStore s, IXmlDataFile data)
@@ -131,6 +132,7 @@ namespace Sync.Database.Xml
                 {
                     Log.w(err, "Dump");
                     xw.Close();
+                    throw;
                 }
             }
         }
