@@ -153,6 +153,7 @@ namespace Sync.Database.Xml
                 {
                     xmlw.Close();
                     Log.w(e, "Dump Sync Store failed");
+                    throw;
                 }
             }
         }
