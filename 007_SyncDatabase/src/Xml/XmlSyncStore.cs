@@ -34,7 +34,7 @@ namespace Sync.Database.Xml
             catch (Exception err)
             {
                 Stat = XResult.Parse(err);
-                Log.w(err, "[Data] XmlDataSet.Open({0}):{1}", Data.Path, err.FullMessage());
+                Log.w(err, "[Data] XmlDataSet.Open({0}):{1}", MetaPath, err.FullMessage());
             }
         }
         public void Create(string id, string st, long userid, XUri uri)
@@ -80,8 +80,8 @@ namespace Sync.Database.Xml
 
         /// <summary>
         /// The identity is written into the document already on disk before the first Dump. A fresh
-        /// empty file has no "data" root, so main is null here and the call throws, which Create
-        /// records in Stat.
+        /// empty file has no "data" root, so the root and the sync section are created here when
+        /// missing.
         /// </summary>
         internal static void Init(DataManager dm, XmlSyncStore s, IXmlDataFile db, string id, string st, long userid, XUri uri)
         {
@@ -90,8 +90,8 @@ namespace Sync.Database.Xml
             s.Meta = new SyncSet(s);
 
             var doc = db.OpenDocument();
-            var main = doc.SelectSingleNode("data") as XmlElement;
-            var sync = main.SelectSingleNode("sync") as XmlElement;
+            var main = doc.SelectSingleNode("data") as XmlElement ?? doc.AppendChild(doc.CreateElement("data")) as XmlElement;
+            var sync = main.SelectSingleNode("sync") as XmlElement ?? main.AppendChild(doc.CreateElement("sync")) as XmlElement;
             XmlSetLoader.Save(s.Meta as SyncSet, userid, id, st, uri, sync);
 
             Dump(dm, s, db);
@@ -154,6 +154,7 @@ namespace Sync.Database.Xml
                 {
                     Log.w(err, "Dump {0}", s.MetaPath);
                     cache.Close();
+                    throw;
                 }
             }
         }
