@@ -131,7 +131,7 @@ namespace Sync.Common
 
         public void WaitLoop(int time)
         {
-            G.Verify(IsReady, "LERR_LOOPER_NOT_READY");
+            G.Verify(IsReady || m_messages.Peek() != null, "LERR_LOOPER_NOT_READY");
             m_messages.Wait(time);
         }
 
@@ -157,15 +157,18 @@ namespace Sync.Common
 
                     while (SliceLoop())
                     {
-                        // Waiting without a timeout relies on Post pulsing the queue; a message
-                        // posted between SliceLoop and this wait is handled only after the next
-                        // post.
+                        // Waiting without a timeout relies on Post pulsing the queue.
                         WaitLoop(-1);
                     }
                 }
                 catch (Exception exp)
                 {
                     // Any failure is reported with a null message, and the loop then exits.
+                    System.Console.WriteLine(exp);
+                    lock (m_lifeMetux)
+                    {
+                        IsReady = false;
+                    }
                     OnLoopError(null);
                 }
                 finally
