@@ -22,8 +22,7 @@ namespace  Sync.Common
             lock (m_metux)
             {
                 m_messages.Enqueue(msg);
-                // Pulse wakes one waiter only; a post with no waiter leaves nothing to wake a
-                // later Wait.
+                // Pulse wakes one waiter only.
                 Monitor.Pulse(m_metux);
             }
         }
@@ -32,7 +31,8 @@ namespace  Sync.Common
         {
             lock (m_metux)
             {
-                Monitor.Wait(m_metux, time);
+                if (m_messages.IsEmpty)
+                    Monitor.Wait(m_metux, time);
             }
         }
 
@@ -40,7 +40,8 @@ namespace  Sync.Common
         {
             lock (m_metux)
             {
-                Monitor.Wait(m_metux);
+                if (m_messages.IsEmpty)
+                    Monitor.Wait(m_metux);
             }
         }
 
