@@ -55,7 +55,7 @@ namespace Sync.Controls.Impls
             string dst = XPath.Combine(dir, bkf);
             // The temporary name is the one passed to ReplaceFile as its backup-file argument; it
             // is deleted right after the replace.
-            string tmp = XPath.Combine(dir, bkf, ".bk");
+            string tmp = XPath.Combine(dir, bkf + ".bk");
 
             if (!XPath.FileExists(fi.FullName))
                 return;
@@ -158,10 +158,12 @@ namespace Sync.Controls.Impls
             if (idx != 0)
                 return null;
 
-            int b = idx + n.Length;
-            int r = n2.Length - e.Length;
+            int b = idx + n.Length + 1;
+            int r = n2.Length - b;
+            if (r < 0)
+                return null;
 
-            string f2 = n2.Substring(b, r);
+            string f2 = n2.Substring(b, r).TrimEnd('.');
             if (f2.Length == 0)
                 return null;
 
