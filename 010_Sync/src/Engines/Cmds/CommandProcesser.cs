@@ -33,6 +33,7 @@ namespace Sync.Engines.Cmds
             m_cmds = new Queue<Command>();
             m_cmdMetux = new object();
             m_lifeMetux = new object();
+            IsStoped = true;
         }
 
         public void Start()
@@ -41,6 +42,7 @@ namespace Sync.Engines.Cmds
                 // Start is only allowed once the processor has been marked stopped, so a second
                 // worker is never started over a live one.
                 G.Verify(IsStoped, "ERROR_INTERNAL_ERROR");
+                IsStoped = false;
                 m_thead = new Thread(MainProc);
                 m_thead.IsBackground = true;
                 m_thead.Start();
@@ -53,11 +55,14 @@ namespace Sync.Engines.Cmds
             NotifyStop();
             lock (m_lifeMetux) {
                 if (!IsStoped) {
-                    // Blocks until another thread pulses the lifecycle lock, then runs the stop
-                    // hook and marks the processor stopped.
-                    Monitor.Wait(m_lifeMetux);
+                    // Runs the stop hook, marks the processor stopped and wakes the worker so it
+                    // exits once the queue is empty.
                     OnStop();
                     IsStoped = true;
+                    Monitor.PulseAll(m_lifeMetux);
+                    lock (m_cmdMetux) {
+                        Monitor.PulseAll(m_cmdMetux);
+                    }
                 }
             }
 
@@ -75,7 +80,9 @@ namespace Sync.Engines.Cmds
 
         public void Wait()
         {
-            Monitor.Wait(m_lifeMetux);
+            lock (m_lifeMetux) {
+                Monitor.Wait(m_lifeMetux);
+            }
         }
 
         public void Append(Command cmd)
@@ -104,7 +111,7 @@ namespace Sync.Engines.Cmds
 
         protected bool OnQuit()
         {
-            return true;
+            return false;
         }
 
         protected void OnStart()
@@ -126,6 +133,8 @@ namespace Sync.Engines.Cmds
                     cmd = Obtain();
 
                     if (cmd == null) {
+                        if (IsStoped)
+                            return;
                         // Waiting releases the queue lock so Append can enqueue; after a pulse the
                         // loop re-checks the queue.
                         Monitor.Wait(m_cmdMetux);
