@@ -318,7 +318,9 @@ namespace Sync.Engines.Impls
                 var p = Ctx.GetSyncPath(lfi.FullName);
                 
                 Ctx.BackupFile(p);
-                this.RemoveFile(lfi);
+                var res = this.RemoveFile(lfi);
+                if (!res.Succeed())
+                    return res;
                 Ctx.CreateRecord(p, OpType.DownLFileBackuped, XResult.OK);
 
                 return XResult.OK;
@@ -433,7 +435,9 @@ namespace Sync.Engines.Impls
                 var p = Ctx.GetSyncPath(lfi.FullName);
 
                 Ctx.BackupFile(p);
-                this.RemoveFile(lfi);
+                var res = this.RemoveFile(lfi);
+                if (!res.Succeed())
+                    return res;
 
                 return XResult.OK;
             }
