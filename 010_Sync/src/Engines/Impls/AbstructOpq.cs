@@ -342,8 +342,8 @@ namespace Sync.Engines.Impls
                 case OpType.DownRDirectoryConflictToFile:
                     return cfg.Both_DirectoryConflict == 1;
                 case OpType.DownRFileAddToDirecotry:
-                // Both mode leaves out DownRFileMergeToDirectory, so that op throws here while it
-                // is accepted by CanRemoveRfiForUp.
+                // Both mode accepts DownRFileMergeToDirectory, as CanRemoveRfiForUp does.
+                case OpType.DownRFileMergeToDirectory:
                 case OpType.DownRFileConflictToDirectory:
                     return cfg.Both_FileConflict == 1;
                 default: throw new XError("ERROR_INTERNAL_ERROR", "OpType not supported!!!");
@@ -399,9 +399,9 @@ namespace Sync.Engines.Impls
         public OpInfo CreateEvent(String path, OpType type, XResult stat, LFileInfo lfi, long rv = 0)
         {
             XUri uri = Ctx.SyncPathToUri(path);
-            // The version is taken from lfi, and the rv parameter is ignored, so the remote
-            // version is always stored as 0.
-            return Create(path, type, stat, uri, lfi.Version, 0);
+            // The local version is taken from lfi, and the rv parameter is stored as the remote
+            // version.
+            return Create(path, type, stat, uri, lfi.Version, rv);
         }
 
         public OpInfo CreateEvent(String path, OpType type, XResult stat, long lv = 0, long rv = 0)
