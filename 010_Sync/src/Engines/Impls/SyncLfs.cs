@@ -120,8 +120,8 @@ namespace Sync.Engines.Impls
             lfi.ATime = XFileTime.ToTimestamp(info, FileTimeType.LastAccessTimeUtc, now);
             lfi.CTime = XFileTime.ToTimestamp(info, FileTimeType.CreationTimeUtc, now);
             lfi.Attr = (Int32)info.Attributes;
-            // Size is always left at 0 here, even for files.
-            lfi.Size = 0;
+            // Size is the file length for files and 0 for directories.
+            lfi.Size = info is FileInfo ? ((FileInfo)info).Length : 0;
             lfi.FullName = XPath.ValidName(info.FullName); 
         }
     }
