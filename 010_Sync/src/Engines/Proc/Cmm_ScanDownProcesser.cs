@@ -599,11 +599,22 @@ namespace Sync.Engines.Proc
             }
             else
 			{
-                // In this branch the event is created but not posted, and the creation result is
-                // not checked before the node is updated.
+                // In this branch the event is posted only when the creation fails, and the node is
+                // updated only after a successful creation.
                 ope = Opq.CreateEvent(item.Path, OpType.DownRDirecotryMerge, r, ri, 0);
 
                 r = Lfs.CreateDirectory(item.Path, ri, out lfi);
+
+                if (item.Failed(r))
+                {
+                    ope = Opq.CreateEvent(item.Path, OpType.DownRDirecotryMerge, r, ri, 0);
+                    Opq.Post(ope);
+
+                    item.Status = ItemStatus.Done;
+                    Log.d("[down.DealMergeDirectory] 1.1.1.c.2 {0}, create dir failed: {1}", ri.Uri, r);
+                    return r;
+                }
+
                 Ltr.UpdateFileNode(lni, lfi, "");
                 item.Status = ItemStatus.Ready;
                 Log.d("[down.DealMergeDirectory] 1.1.1.c.2 {0}", ri.Uri);
@@ -1150,7 +1161,7 @@ namespace Sync.Engines.Proc
                 if (Opq.IsDownloading(item.Path, ri.Version))
                 {
                     item.Status = ItemStatus.Done;
-                    Log.d("[down.DealMergeFileToFile] 2.2.1.2 downloading skip => {1}", ri.Uri);
+                    Log.d("[down.DealMergeFileToFile] 2.2.1.2 downloading skip => {0}", ri.Uri);
                     return r;
                 }
 
@@ -1776,6 +1787,7 @@ namespace Sync.Engines.Proc
             if (r.Succeed() == false)
             {
                 ope = Opq.CreateEvent(full, OpType.DownRFileDelete, r, lfi.Version, 0);
+                Opq.Post(ope);
 
                 Log.d("[down.DealDeleteFile] 2.2.1.c.3 rm file failed {0}", full);
                 return r;
