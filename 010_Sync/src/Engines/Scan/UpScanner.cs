@@ -296,9 +296,8 @@ namespace Sync.Engines.Scan
                     {
                         if (cni == null || cni.LV != cfi.Version || force)
                         {
-                            // The upload is queued with the lfi and lni passed in, not with the
-                            // child entry cfi.
-                            OpInfo info = opq.CreateUpload(path, lfi, lni);
+                            // The upload is queued with the child entry cfi and its node.
+                            OpInfo info = opq.CreateUpload(path, cfi, cni);
 
                             // The node is created only when it is missing; an existing node with a
                             // different LV is left unchanged here.
