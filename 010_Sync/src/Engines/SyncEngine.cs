@@ -270,8 +270,9 @@ namespace Sync.Engines
             }
             else
             {
-                // A looper that has quit leaves Status as it is and posts nothing.
-                if (ret.Stat == "LERR_LOOPER_QUITED")
+                // A looper that has quit, or a sync refused while another scans, leaves Status as
+                // it is and posts nothing.
+                if (ret.Stat == "LERR_LOOPER_QUITED" || ret.Stat == "LERR_ENGINE_ANLYSING")
                 {
                     return;
                 }
@@ -499,11 +500,11 @@ namespace Sync.Engines
             {
                 if (lni == null)
                 {
-                    lni = Ltr.CreateNode(it.Path, lfi.Attr, lfi.Version, it.Item.RSMTime, it.Item.Size, it.Item.Stor);
+                    lni = Ltr.CreateNode(it.Path, lfi.Attr, it.MTime, it.Item.RSMTime, it.Item.Size, it.Item.Stor);
                 }
                 else
                 {
-                    Ltr.UpdateFileNode(lni, lfi.Version, it.Item.RSMTime, it.Item.Size, it.Item.Stor, 0);
+                    Ltr.UpdateFileNode(lni, it.MTime, it.Item.RSMTime, it.Item.Size, it.Item.Stor, 0);
                 }
                 Opq.TryRemove(op.Path, false);
             }
@@ -551,7 +552,7 @@ namespace Sync.Engines
             {
                 Opq.TryRemove(op.Path, false);
                 if (lni != null && !lni.IsDirectory()) Ltr.RemoveNode(lni);
-                Ctx.CreateRecord(it.Path, OpType.Upload, op.Stat, 0, 0, default(XUri));
+                Ctx.CreateRecord(it.Path, OpType.Download, op.Stat, 0, 0, default(XUri));
                 return XResult.OK;
             }
             else if (ret.Stat == "LERR_PROC_EXITED" || ret.Stat == "LERR_PROC_ABORTED")
@@ -613,9 +614,9 @@ namespace Sync.Engines
 
             if (Ctx.ST == SyncType.Both || Ctx.ST == SyncType.Down)
             {
-                // When the local file differs from the version seen at queue time (or none was
-                // seen, LMTime 0), the cache is moved over with no backup.
-                if (lfi != null && (it.LMTime == 0 || it.LMTime != lfi.Version))
+                // When the local file still matches the version seen at queue time (and one was
+                // seen, LMTime not 0), the cache is moved over with no backup.
+                if (lfi != null && it.LMTime != 0 && it.LMTime == lfi.Version)
                 {
                     lfi = MoveCacheToFile(it.Path);
 
