@@ -37,8 +37,7 @@ namespace Sync.Impls
             var fi = null as FileBackup;
             if (!Items.TryGetValue(id, out fi))
             {
-                fi = new FileBackup { Id = id, Path = syncPath, };
-                Items.TryAdd(id, fi);
+                fi = Items.GetOrAdd(id, new FileBackup { Id = id, Path = syncPath, });
             }
 
             var fii = null as FileBackup.Item;
