@@ -46,15 +46,23 @@ namespace Sync.Impls
         #region Blockers
 
         /// <summary>
-        /// Runs downloads before uploads. Processors stay queued after running, so a second call
-        /// runs them again, and a repeated download then throws on the duplicate cache id.
+        /// Runs downloads before uploads. Processors are dequeued as they run, so a second call
+        /// runs only work posted since the previous one.
         /// </summary>
         public void Execute()
         {
             foreach (var kv in DlProcs)
-                kv.Value.Execute();
+            {
+                MDownloadProcesser dl;
+                if (DlProcs.TryRemove(kv.Key, out dl))
+                    dl.Execute();
+            }
             foreach (var kv in UpProcs)
-                kv.Value.Execute();
+            {
+                MUploadProcesser up;
+                if (UpProcs.TryRemove(kv.Key, out up))
+                    up.Execute();
+            }
         }
 
         #endregion
