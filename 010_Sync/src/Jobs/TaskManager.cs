@@ -72,7 +72,10 @@ namespace Sync.Jobs
         {
             lock (m_metux)
             {
-                Monitor.Wait(m_metux, wait);
+                if (!m_isAborted)
+                {
+                    Monitor.Wait(m_metux, wait);
+                }
                 return m_isAborted;
             }
         }
