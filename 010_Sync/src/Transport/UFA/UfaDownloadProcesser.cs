@@ -32,7 +32,14 @@ namespace Sync.Transport.UFA {
         protected override void OnAbort() {
             var c = Ctx;
             if (c != null) {
-                foreach (var job in c.Jobs) {
+                UfaDownloadJob[] jobs = null;
+                lock (m_writeMetux) {
+                    if (c.Jobs != null)
+                        jobs = c.Jobs.ToArray();
+                }
+                if (jobs == null)
+                    return;
+                foreach (var job in jobs) {
                     job.Abort();
                 }
             }
@@ -214,7 +221,9 @@ namespace Sync.Transport.UFA {
             job.Ctx = ctx;
             job.Index = index;
             job.WritePart = OnWritePart;
-            ctx.Jobs.Add(job);
+            lock (m_writeMetux) {
+                ctx.Jobs.Add(job);
+            }
             job.Enter();
             return job;
         }
