@@ -31,8 +31,13 @@ namespace Sync.Transport.UFA {
         /// Aborts every started part job; Jobs is null until part jobs are created.
         /// </summary>
         protected override void OnAbort() {
-            if (Ctx.Jobs != null) {
-                foreach (var job in Ctx.Jobs) {
+            var jobs = Ctx.Jobs;
+            if (jobs != null) {
+                UfaUploadJob[] all;
+                lock (jobs) {
+                    all = jobs.ToArray();
+                }
+                foreach (var job in all) {
                     job.Abort();
                 }
             }
@@ -92,6 +97,9 @@ namespace Sync.Transport.UFA {
                 VerifyContinuable();
             }
 
+            foreach (var job in ctx.Jobs) {
+                job.Wait();
+            }
             G.Verify(CheckFileModify(ctx, size, ctime, mtime));
 
             var commit_ret = Commit(ctx);
@@ -132,7 +140,9 @@ namespace Sync.Transport.UFA {
                 if (ctx.Stat.Is("LERR_UPLOAD_UFA_UPLOADID_EXPIRED")) {
                     var ret = Api.RequestUploadByPath(
                         uri, true, true, size, ctime, mtime, parts);
-                    G.Verify(ret.Stat, ret.Message);
+                    if (ret.Stat != "LERR_UPLOAD_UFA_FILE_EXISTS") {
+                        G.Verify(ret.Stat, ret.Message);
+                    }
                     return UpdatePreparedContext(ctx, ret, parts);
                 } else {
                     return XResult.OK;
@@ -216,7 +226,9 @@ namespace Sync.Transport.UFA {
             job.Index = index;
             job.ReadPart = OnReadPart;
             job.Process = OnProgress;
-            ctx.Jobs.Add(job);
+            lock (ctx.Jobs) {
+                ctx.Jobs.Add(job);
+            }
             job.Enter();
             return job;
 
