@@ -163,6 +163,8 @@ namespace AlvoLia
                 BtnEnable = true;
                 if (_ribbon != null)
                     _ribbon.Invalidate();
+                else if (btnUploadAttachments != null)
+                    btnUploadAttachments.Enabled = OnGetPressedBtn(null);
             }
             catch
             {
@@ -187,7 +189,7 @@ namespace AlvoLia
 				{
 					string text = Common.GetConfigValue("NorvaViaUpload");
 
-					NetOffice.OfficeApi.CommandBar commandBar = _excelApplication.ActiveWorkbook.CommandBars["Standard"] as NetOffice.OfficeApi.CommandBar;
+					NetOffice.OfficeApi.CommandBar commandBar = (_excelApplication.ActiveWorkbook.CommandBars ?? _excelApplication.CommandBars)["Standard"] as NetOffice.OfficeApi.CommandBar;
 					this.btnUploadAttachments = commandBar.Controls[text] as CommandBarButton;
 					btnUploadAttachments.Enabled = OnGetPressedBtn(null);
 				}
@@ -234,7 +236,7 @@ namespace AlvoLia
 		/// </summary>
         private void AddClassicControls()
         {
-            NetOffice.OfficeApi.CommandBar commandBar = _excelApplication.ActiveWorkbook.CommandBars["Standard"] as NetOffice.OfficeApi.CommandBar;
+            NetOffice.OfficeApi.CommandBar commandBar = (_excelApplication.ActiveWorkbook.CommandBars ?? _excelApplication.CommandBars)["Standard"] as NetOffice.OfficeApi.CommandBar;
             string label = Common.GetConfigValue("NorvaViaUpload");
             string tooltip = Common.GetConfigValue("NorvaViaUploadTooltip");
             try
@@ -772,14 +774,16 @@ namespace AlvoLia
             ConnectionOptions oConn = new ConnectionOptions();
             ManagementScope mgmtScope = new ManagementScope(@"\\localhost", oConn);
             ObjectQuery objQuery = new System.Management.ObjectQuery("select AddressWidth from Win32_Processor");
-            ManagementObjectSearcher objCPUSearcher = new ManagementObjectSearcher(mgmtScope, objQuery);
-            ManagementObjectCollection CPUCollections = objCPUSearcher.Get();
-            string res = null;
-            foreach (ManagementObject mObj in CPUCollections)
+            using (ManagementObjectSearcher objCPUSearcher = new ManagementObjectSearcher(mgmtScope, objQuery))
+            using (ManagementObjectCollection CPUCollections = objCPUSearcher.Get())
             {
-                res = mObj["AddressWidth"].ToString();
+                string res = null;
+                foreach (ManagementObject mObj in CPUCollections)
+                {
+                    res = mObj["AddressWidth"].ToString();
+                }
+                return res;
             }
-            return res;
         }
 
         /// <summary>
@@ -789,7 +793,7 @@ namespace AlvoLia
         /// </summary>
         public void RunClient()
         {
-            RegistryKey _rk_local;
+            RegistryKey _rk_local = null;
             string str_InstallPath = "";
             string str_toReg = "";
             string appName = Common.GetConfigValue("appName");
@@ -822,6 +826,11 @@ namespace AlvoLia
                     MessageBoxDefaultButton.Button1,
                     MessageBoxOptions.ServiceNotification
                );
+            }
+            finally
+            {
+                if (_rk_local != null)
+                    _rk_local.Close();
             }
         }
 	}

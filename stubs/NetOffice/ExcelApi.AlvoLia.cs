@@ -19,6 +19,7 @@ namespace NetOffice.ExcelApi
         string version = Environment.GetEnvironmentVariable("OFFICE_VERSION") ?? "16.0";
         Application_SheetBeforeDoubleClickEventHandler sheetBeforeDoubleClick;
         Application_SheetChangeEventHandler sheetChange;
+        readonly CommandBars commandBars = new CommandBars();
 
         /// <summary>
         /// "16.0" unless OFFICE_VERSION names another, e.g. "12.0" for Excel 2007.
@@ -40,6 +41,14 @@ namespace NetOffice.ExcelApi
         {
             add { Application.sheetChange += value; }
             remove { Application.sheetChange -= value; }
+        }
+
+        /// <summary>
+        /// Excel's own command bars, which Excel shows for a workbook that is not embedded.
+        /// </summary>
+        public CommandBars CommandBars
+        {
+            get { return Application.commandBars; }
         }
 
         /// <summary>
