@@ -10,10 +10,9 @@ namespace AlvoLia
         public const string ERR_SERVER_EXCEPTION = "ERR_SERVER_EXCEPTION";
         public const string ERR_UI_BUSY = "ERR_UI_BUSY";
         /// <summary>
-        /// Holds the same text as ERR_CLIENT_NOT_LOGINED, so a reply with that text matches both
-        /// constants.
+        /// Status sent when the upload id is not known to the client.
         /// </summary>
-        public const string ERR_UPLOAD_ID_NOT_FOUND = "ERR_CLIENT_NOT_LOGINED";
+        public const string ERR_UPLOAD_ID_NOT_FOUND = "ERR_UPLOAD_ID_NOT_FOUND";
         public const string ERR_SHARE_ID_NOT_FOUND = "ERR_SHARE_ID_NOT_FOUND";
         public const string ERR_UPLOAD_CANCEL = "ERR_UPLOAD_CANCEL";
         public const string ERR_SHARE_CANCEL = "ERR_SHARE_CANCEL";
