@@ -124,7 +124,12 @@ namespace Sync.Win
             Process.StartInfo.RedirectStandardOutput = true;
             Process.StartInfo.RedirectStandardError = true;
             Process.StartInfo.CreateNoWindow = true;
-            return Process.Start();
+            bool started = Process.Start();
+            if (started) {
+                Process.BeginOutputReadLine();
+                Process.BeginErrorReadLine();
+            }
+            return started;
         }
 
         /// <summary>
@@ -138,6 +143,7 @@ namespace Sync.Win
                 Process.StandardInput.Flush();
                 Process.WaitForExit();
                 int exitCode = Process.ExitCode;
+                Process.Dispose();
                 Process = null;
                 return exitCode;
 
