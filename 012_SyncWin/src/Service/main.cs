@@ -17,11 +17,12 @@ namespace Sync.Win.Service
     class Program
     {
         /// <summary>
-        /// The exit code from Loop is dropped.
+        /// The exit code from Loop becomes the process exit code.
         /// </summary>
         static void Main(string[] args)
         {
             var ret = MainServer.Loop(args);
+            Environment.ExitCode = ret;
         }
 
 
@@ -106,7 +107,7 @@ namespace Sync.Win.Service
                     m_server.AsyncListen(m_interalIPC.ServerName);
                     isSingle = true;
                 }
-            }, 100);
+            }, timeout);
             return isSingle;
         }
 
@@ -152,7 +153,7 @@ namespace Sync.Win.Service
                         }
                         break;
                     default:
-                        return m_router.Handle(rsp);
+                        return OnSerice(rsp);
 
                 }
 
@@ -235,6 +236,7 @@ namespace Sync.Win.Service
 
             } catch (Exception e) {
                 // Tears down whatever was set up; Loop then exits with -3.
+                Log.e(e, "[MainServer] Start failed");
                 Stop();
                 return false;
             }
@@ -451,6 +453,7 @@ namespace Sync.Win.Service
             Cfg.Path = XPath.EnableSubDirectory(Cfg.Path, Cfg.Server.Host);
             // Replaces the manager made in the constructor; the new one reports events back
             // through this service.
+            Manager.Uninit();
             Manager = new SyncManager();
             Manager.Handler = this;
             Manager.Init(Cfg);
