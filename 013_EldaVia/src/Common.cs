@@ -80,9 +80,12 @@ namespace EldaVia
                 // 遍历配置项，查找匹配的键
                 foreach (XmlNode node in appSettingsNode.ChildNodes)
                 {
-                    // Throws on comments or text nodes under appSettings; the catch then returns
-                    // empty for every key.
-                    XmlElement addElement = (XmlElement)node;
+                    // Comments or text nodes under appSettings are skipped.
+                    XmlElement addElement = node as XmlElement;
+                    if (addElement == null)
+                    {
+                        continue;
+                    }
                     string keyValue = addElement.GetAttribute("key");
                     string valueValue = addElement.GetAttribute("value");
                     if(keyValue == keyName)
