@@ -96,14 +96,20 @@ namespace Metrics
             // take effect; both are restored afterwards in reverse order.
             m_chart.Dock = DockStyle.None;
             m_chart.Size = ExportChartSize;
-            // An exception from SaveImage skips the restore steps below, leaving the chart at
-            // export size and the help title hidden.
-            m_chart.SaveImage(filename, ImageFormat.Png);
-            m_chart.Size = chartSize;
-            m_chart.Dock = dockStyle;
+            // The restore steps below run even if SaveImage throws, so the chart returns to its
+            // on-screen size and the help title is shown again.
+            try
+            {
+                m_chart.SaveImage(filename, ImageFormat.Png);
+            }
+            finally
+            {
+                m_chart.Size = chartSize;
+                m_chart.Dock = dockStyle;
 
-            if (helpFilter != null)
-                helpFilter.Visible = true;
+                if (helpFilter != null)
+                    helpFilter.Visible = true;
+            }
         }
 
         /// <summary>
