@@ -212,7 +212,7 @@ namespace Metrics
 
         public override void AddFilter(StringBuilder cmd)
         {
-            cmd.Append("(T1.Subject COLLATE NOCASE LIKE @search OR Sender COLLATE NOCASE LIKE @search OR T2.Recipients COLLATE NOCASE LIKE @search)");
+            cmd.Append("(T1.Subject COLLATE NOCASE LIKE @search ESCAPE '\\' OR Sender COLLATE NOCASE LIKE @search ESCAPE '\\' OR T2.Recipients COLLATE NOCASE LIKE @search ESCAPE '\\')");
         }
         public override void AddFilterDesc(StringBuilder sb)
         {
@@ -225,9 +225,11 @@ namespace Metrics
             StringBuilder stext = new StringBuilder(m_search.Length + 4);
             stext.Append(m_search);
 
-            // Wraps the text in % so that it matches anywhere in the field. The LIKE has no ESCAPE
-            // clause, so the doubled % is still two wildcards, and _ is not escaped either.
-            stext.Replace("%", "%%");
+            // Wraps the text in % so that it matches anywhere in the field. The escape character,
+            // % and _ are escaped with \ so that they match literally.
+            stext.Replace("\\", "\\\\");
+            stext.Replace("%", "\\%");
+            stext.Replace("_", "\\_");
             stext.Insert(0, '%');
             stext.Append('%');
 
