@@ -34,6 +34,7 @@ namespace interop {
 		protected virtual void Dispose( [MarshalAs(UnmanagedType.U1)] bool disposing ) {
 			if ( disposing ) {
 				Module1.vo(_ptr);
+				_ptr = null;
 				GC.KeepAlive(this);
 			}
 			else
@@ -70,6 +71,7 @@ namespace interop {
 			// Guards against freeing a handle that was never allocated.
 			if (_ip != IntPtr.Zero)
 			  Marshal.FreeHGlobal(_ip);
+			_ip = IntPtr.Zero;
 			GC.KeepAlive(this);
 		  }
 		[HandleProcessCorruptedStateExceptions]
