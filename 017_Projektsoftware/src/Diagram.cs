@@ -149,14 +149,24 @@ namespace Projektsoftware
                 image.Height = this.Height - 40;
             // Each resize replaces the bitmap, so earlier plots are lost until DrawPicture runs
             // again.
+            Bitmap oldDiagram = BmpDiagram;
             BmpDiagram = new Bitmap(image.Width, image.Height);
             image.Image = BmpDiagram;
+            if (GDiagram != null)
+                GDiagram.Dispose();
             GDiagram = Graphics.FromImage(image.Image);
+            if (oldDiagram != null && oldDiagram != Pre)
+                oldDiagram.Dispose();
 
             legend.Location = new Point(this.Width - legend.Width - 10, this.Height - legend.Height - 10);
+            Bitmap oldLegend = BmpLegend;
             BmpLegend = new Bitmap(legend.Width, legend.Height);
             legend.Image = BmpLegend;
+            if (GLegend != null)
+                GLegend.Dispose();
             GLegend = Graphics.FromImage(legend.Image);
+            if (oldLegend != null)
+                oldLegend.Dispose();
             GLegend.DrawString("Sensor 1", myFont, new SolidBrush(Color.Black), new Point(10, 15));
             GLegend.FillRectangle(new SolidBrush(MyColor[(int)SenCol.Sensor1]), 60, 20, 70, 2);
             GLegend.DrawString("Sensor 2", myFont, new SolidBrush(Color.Black), new Point(150, 15));
@@ -221,13 +231,13 @@ namespace Projektsoftware
             for (int i = 1; i <= image.Width / vLineSpace; i++)
             {
                 // Axis labels convert pixel x back to a sample index by dividing by SkalH.
-                GDiagram.DrawString(@"" + (int)(i * vLineSpace / SkalH), myFont, new SolidBrush(Color.Black), new Point(vLineSpace * i - 10, image.Height - 15));
+                GDiagram.DrawString(@"" + (int)(i * vLineSpace / SkalH), myFont, Brushes.Black, new Point(vLineSpace * i - 10, image.Height - 15));
             }
 
             for (int i = 0; i <= lineHeight; i++)
             {
                 Values[i] = Min[SelectedWindow] + i * Unit[SelectedWindow];
-                GDiagram.DrawString(@"" + Values[i], myFont, new SolidBrush(Color.Black), new Point(5, startY - i * hLineSpace));
+                GDiagram.DrawString(@"" + Values[i], myFont, Brushes.Black, new Point(5, startY - i * hLineSpace));
             }
         }
 
@@ -267,7 +277,8 @@ namespace Projektsoftware
                                 start = new Point((int)( i    * SkalH), 0);
                                 end   = new Point((int)((i + 1) * SkalH), 0);
                             }
-                            GDiagram.DrawLine(new Pen(MyColor[j - SelectedWindow * 4]), start, end);
+                            using (Pen pen = new Pen(MyColor[j - SelectedWindow * 4]))
+                                GDiagram.DrawLine(pen, start, end);
                         }
                     }
                 }
@@ -309,10 +320,8 @@ namespace Projektsoftware
                                 start = new Point((int)(i * SkalH), 0);
                                 end = new Point((int)((i + 1) * SkalH), 0);
                             }
-                            if(WhiteLine)
-                                GDiagram.DrawLine(new Pen(Color.White), start, end);
-                            else
-                                GDiagram.DrawLine(new Pen(MyColor[j - SelectedWindow * 4]), start, end);
+                            using (Pen pen = new Pen(WhiteLine ? Color.White : MyColor[j - SelectedWindow * 4]))
+                                GDiagram.DrawLine(pen, start, end);
                         }
                     }
                 }
@@ -333,9 +342,17 @@ namespace Projektsoftware
                     if (ShowSensors[i % 4])
                     {
                         Point start, end;
-                        start = new Point((int)(0 * SkalH), image.Height - Math.Abs((Min[SelectedWindow] - Max[i]) / DeltaProPixel[SelectedWindow]));
-                        end = new Point((int)(Data.GetLength(0) * SkalH), image.Height - Math.Abs((Min[SelectedWindow] - Max[i]) / DeltaProPixel[SelectedWindow]));
-                        GDiagram.DrawLine(new Pen(MyColor[i - SelectedWindow * 4]), start, end);
+                        try
+                        {
+                            start = new Point((int)(0 * SkalH), image.Height - Math.Abs((Min[SelectedWindow] - Max[i]) / DeltaProPixel[SelectedWindow]));
+                            end = new Point((int)(Data.GetLength(0) * SkalH), image.Height - Math.Abs((Min[SelectedWindow] - Max[i]) / DeltaProPixel[SelectedWindow]));
+                        }
+                        catch (DivideByZeroException)
+                        {
+                            start = new Point((int)(0 * SkalH), 0);
+                            end = new Point((int)(Data.GetLength(0) * SkalH), 0);
+                        }
+                        GDiagram.DrawLine(new Pen(MyColor[i % 4]), start, end);
                     }
                 }
                 image.Refresh();
@@ -423,7 +440,7 @@ namespace Projektsoftware
                 // and steps by 100/2 = 50 (150, 200, 250), ending at 300.
                 while (unit % Unit[SelectedWindow] != unit)
                 {
-                    Unit[SelectedWindow] += (int)(Math.Pow(10, Convert.ToString(unit).Length - 1) / (Convert.ToString(unit).Length - 1));
+                    Unit[SelectedWindow] += (int)(Math.Pow(10, Convert.ToString(unit).Length - 1) / Math.Max(1, Convert.ToString(unit).Length - 1));
                 }
                 // When Data is set, CompareData never influences the scale and is drawn on Data's
                 // axes.
@@ -465,7 +482,7 @@ namespace Projektsoftware
                 Unit[SelectedWindow] = (int)Math.Pow(10, Convert.ToString(unit).Length - 1);
                 while (unit % Unit[SelectedWindow] != unit)
                 {
-                    Unit[SelectedWindow] += (int)(Math.Pow(10, Convert.ToString(unit).Length - 1) / (Convert.ToString(unit).Length - 1));
+                    Unit[SelectedWindow] += (int)(Math.Pow(10, Convert.ToString(unit).Length - 1) / Math.Max(1, Convert.ToString(unit).Length - 1));
                 }
             }
         }
@@ -556,9 +573,14 @@ namespace Projektsoftware
             if (Data != null && !Null)
             {
                 // A fresh bitmap keeps lines from the previous window off the new plot.
+                Bitmap oldDiagram = BmpDiagram;
                 BmpDiagram = new Bitmap(image.Width, image.Height);
                 image.Image = BmpDiagram;
+                if (GDiagram != null)
+                    GDiagram.Dispose();
                 GDiagram = Graphics.FromImage(image.Image);
+                if (oldDiagram != null && oldDiagram != Pre)
+                    oldDiagram.Dispose();
                 DrawPicture();
             }
         }
@@ -583,7 +605,7 @@ namespace Projektsoftware
                     Cursor.Current = Cursors.WaitCursor;
                     // The smaller ratio makes the whole dragged rectangle fit. Example: image
                     // 800x400, drag 200x200 gives min(4, 2) = 2.
-                    MyZoom = Math.Min((float)image.Width / (EndX - StartX), (float)image.Height / (EndY - StartY));
+                    MyZoom = Math.Min((float)image.Width / Math.Max(1, EndX - StartX), (float)image.Height / Math.Max(1, EndY - StartY));
                     Pre = image.Image;
 
                     image.Size = new Size((int)(PicturePanel.Width * MyZoom), (int)(PicturePanel.Height * MyZoom));
