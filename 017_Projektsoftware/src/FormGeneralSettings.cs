@@ -122,6 +122,8 @@ namespace Projektsoftware
             else
                 this.RadioTakeLastMeas.Checked = true;
 
+            cbUnbound.Checked = generalSettings.getUnboundLayers();
+
             if (generalSettings.GetShowPlausibility() == false)
                 CBShowPlausibilty.Checked = false;
             else
