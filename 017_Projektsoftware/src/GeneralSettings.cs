@@ -193,8 +193,8 @@ namespace Projektsoftware
             FS_For_Contractor = (string)Registry.GetValue(Path, RegVal_FS_For_Contractor, "");
             FS_For_Ordering = (string)Registry.GetValue(Path, RegVal_FS_For_Ordering, "");
 
-            // This starts at 0 on every read. It changes only through setUnboundLayers.
-            Unbound_Layer = 0;
+            // A stored value is read back. It starts at 0 when none has been written.
+            Unbound_Layer = (int)Registry.GetValue(Path, RegVal_SpecUnboundLayer, 0);
 
             proxy_Server = (string)Registry.GetValue(Path, RegVal_Proxy_Server, "");
             proxy_Port = (int)Registry.GetValue(Path, RegVal_Proxy_Port, 0);
@@ -413,11 +413,10 @@ namespace Projektsoftware
                 if (i != -1)
                 {
                     Registry.SetValue(Path, RegVal_UserFriendly + i, FriendlyName, RegistryValueKind.String);
-                    // The name is replaced at i only when it already occurs anywhere in the list.
-                    // Otherwise it is inserted at i, moving later names up one place.
-                    if (UserFriendlyName.Contains(FriendlyName))
-                        UserFriendlyName[i] = FriendlyName;
-                    else UserFriendlyName.Insert(i, FriendlyName);
+                    // The name is replaced at i. The list is padded with empty names up to i first.
+                    while (UserFriendlyName.Count <= i)
+                        UserFriendlyName.Add("");
+                    UserFriendlyName[i] = FriendlyName;
                 }
             }
         }
