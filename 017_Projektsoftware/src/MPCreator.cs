@@ -745,16 +745,19 @@ namespace Projektsoftware
                 // 20 + 2 * 65 + 15 = 165.
                 int P_Y = DistY + Dist * (3*Height + DistY) + P_Yplus;
 
-                g.FillRectangle(new SolidBrush(u), P_X, P_Y, Width, Height);
-                g.DrawRectangle(new Pen(new SolidBrush(r), 1), P_X, P_Y, Width, Height);
+                using (SolidBrush FillBrush = new SolidBrush(u)) g.FillRectangle(FillBrush, P_X, P_Y, Width, Height);
+                using (Pen BorderPen = new Pen(r, 1)) g.DrawRectangle(BorderPen, P_X, P_Y, Width, Height);
                 Font CharFont = new Font("Tahoma", 10, FontStyle.Regular, GraphicsUnit.Pixel);
                 StringFormat NewFormat = new StringFormat();
                 NewFormat.Alignment = StringAlignment.Center;
                 NewFormat.LineAlignment = StringAlignment.Center;
                 // Refl is an index into TypeDef.reflectorT3, so it must lie inside that array.
-                g.DrawString(Reflectors[Refl], CharFont, new SolidBrush(Color.Black), new PointF(P_X + Width / 2, P_Y + Height / 2 +2), NewFormat);
+                g.DrawString(Reflectors[Refl], CharFont, Brushes.Black, new PointF(P_X + Width / 2, P_Y + Height / 2 +2), NewFormat);
 
                 g.Flush();
+                g.Dispose();
+                CharFont.Dispose();
+                NewFormat.Dispose();
             }
             else
             {
@@ -802,18 +805,21 @@ namespace Projektsoftware
                         // then "3.4".
                         String HW3 = String.Format("{0:n0}", TPos / MainSubFactor + "," + TPos % MainSubFactor);
                         HW3 = HW3.Replace(',', '.');
-                        g.DrawString(HW3, CharFont, new SolidBrush(Color.Black), new PointF(InBM.Width - 25, DistY + i * (3 * Height + DistY) + 18), NewFormat);
-                        g.DrawString(NxtHwM, CharFont, new SolidBrush(Color.Black), new PointF(InBM.Width - 23, DistY + i * (3 * Height + DistY) + 18));
+                        g.DrawString(HW3, CharFont, Brushes.Black, new PointF(InBM.Width - 25, DistY + i * (3 * Height + DistY) + 18), NewFormat);
+                        g.DrawString(NxtHwM, CharFont, Brushes.Black, new PointF(InBM.Width - 23, DistY + i * (3 * Height + DistY) + 18));
                     }
                     else
                     {
-                        g.DrawString(HW, CharFont, new SolidBrush(Color.Black), new PointF(InBM.Width - 25, DistY + i * (3 * Height + DistY)), NewFormat);
-                        g.DrawString(NxtHwM, CharFont, new SolidBrush(Color.Black), new PointF(InBM.Width - 23, DistY + i * (3 * Height + DistY)));
-                        g.DrawString(HW2, CharFont, new SolidBrush(Color.Black), new PointF(InBM.Width - 25, DistY + i * (3 * Height + DistY) + 12), NewFormat);
-                        g.DrawString(NxtHwS, CharFont, new SolidBrush(Color.Black), new PointF(InBM.Width - 23, DistY + i * (3 * Height + DistY) + 12));
+                        g.DrawString(HW, CharFont, Brushes.Black, new PointF(InBM.Width - 25, DistY + i * (3 * Height + DistY)), NewFormat);
+                        g.DrawString(NxtHwM, CharFont, Brushes.Black, new PointF(InBM.Width - 23, DistY + i * (3 * Height + DistY)));
+                        g.DrawString(HW2, CharFont, Brushes.Black, new PointF(InBM.Width - 25, DistY + i * (3 * Height + DistY) + 12), NewFormat);
+                        g.DrawString(NxtHwS, CharFont, Brushes.Black, new PointF(InBM.Width - 23, DistY + i * (3 * Height + DistY) + 12));
                     }
+                    CharFont.Dispose();
+                    NewFormat.Dispose();
                 }
                 g.Flush();
+                g.Dispose();
             }
         }
 
@@ -1473,7 +1479,7 @@ namespace Projektsoftware
                 {
                     MeasProcsToTable(GetSelectedDevice().MPs, TableMP, false);
                 }
-                MeasProcsToTable(PreMPs, TableMP, false);
+                MeasProcsToTable(PreMPs, TableMP, true);
             }
             else
             {
