@@ -157,6 +157,7 @@ namespace Projektsoftware
                     FormSheet.RePaintTable(FormSheet.OnePageRowsDTS);
                     BufferedAndRealView(false);
 
+                    SetStatus(MyResources.GetString("IDS_TRM_READY"));
                     return;
                }
                this.SelDataSets = this.MyDataHandler.GetDataSetsByID(GetSelectedIDs());
@@ -221,11 +222,11 @@ namespace Projektsoftware
                }
                // Header cells above columns 6 and 7 are drawn black for three layers and light
                // gray for two.
-               this.FormSheet.SetTextColor(FormSheetStyle.FirstStationRow - 3, 6, col);
-               this.FormSheet.SetTextColor(FormSheetStyle.FirstStationRow - 2, 6, col);
-               this.FormSheet.SetTextColor(FormSheetStyle.FirstStationRow - 2, 7, col);
-               this.FormSheet.SetTextColor(FormSheetStyle.FirstStationRow - 1, 6, col);
-               this.FormSheet.SetTextColor(FormSheetStyle.FirstStationRow - 1, 7, col);
+               InFormSheet.SetTextColor(FormSheetStyle.FirstStationRow - 3, 6, col);
+               InFormSheet.SetTextColor(FormSheetStyle.FirstStationRow - 2, 6, col);
+               InFormSheet.SetTextColor(FormSheetStyle.FirstStationRow - 2, 7, col);
+               InFormSheet.SetTextColor(FormSheetStyle.FirstStationRow - 1, 6, col);
+               InFormSheet.SetTextColor(FormSheetStyle.FirstStationRow - 1, 7, col);
 
                int L1 = 1;
                int L2 = 2;
@@ -611,11 +612,11 @@ namespace Projektsoftware
 
                                         // A station with L2, L4 and L7 gets two rows: one with L4
                                         // and one with L7 in column 6. Only the row whose column 6
-                                        // equals the L7 depth, formatted here with one decimal,
+                                        // equals the L7 depth, formatted here as in the cell,
                                         // gets a difference. The L4 row keeps column 7 empty.
                                         if (j == 6 && (Stations[stid].getMultMeas(L2) != null && Stations[stid].getMultMeas(L4) != null))
                                         {
-                                             if (Stations[stid].getMultMeas(L7) != null && InFormSheet[i, 6] == string.Format("{0:f1}", Math.Round(Stations[stid].getMultMeas(L7).getDepth(amm, true, ref threeLayerCalculation) * unitFactor, decimals, MidpointRounding.AwayFromZero)))
+                                             if (Stations[stid].getMultMeas(L7) != null && InFormSheet[i, 6] == String.Format("{0:" + sff + "}", MyRounding(Math.Round(Stations[stid].getMultMeas(L7).getDepth(amm, true, ref threeLayerCalculation) * unitFactor, decimals, MidpointRounding.AwayFromZero))))
                                              {
                                                   // The difference is always rounded to one decimal,
                                                   // then formatted with the unit's decimals. With two
@@ -937,12 +938,12 @@ namespace Projektsoftware
                          {
                               //Nichts tun, Bild wird nicht skaliert !
                          }
-                         else if (original_width < new_width && original_height > new_height)
+                         else if (original_width <= new_width && original_height > new_height)
                          {
                               original_width = ((new_height) / original_height) * original_width;
                               original_height = (new_height);
                          }
-                         else if (original_width > new_width && original_height < new_height)
+                         else if (original_width > new_width && original_height <= new_height)
                          {
                               original_height = (new_width) / original_width * original_height;
                               original_width = (new_width);
@@ -971,6 +972,7 @@ namespace Projektsoftware
                          BufferedAndRealView(false);
 
                          FormSheetBuffer.SetLogo(new Bitmap(bm, new Size((int)original_width, (int)original_height)));
+                         bm.Dispose();
                          UpdatePreview(false);
                          SetDefaultCursor();
 
@@ -1130,7 +1132,7 @@ namespace Projektsoftware
 
           private void MenuClose_Click(object sender, EventArgs e)
           {
-               Environment.Exit(0);
+               this.Close();
           }
 
           private void Main_FormClosing(object sender, FormClosingEventArgs e)
