@@ -224,7 +224,11 @@ namespace Projektsoftware
 				int bx = (int)MIT_FUNCTIONS.General.convertToInt32(this.TBBeginCompare.Text);
 				int endx = 0;
 				FileStream fs1 = new FileStream(this.TBFileToCompare1.Text, System.IO.FileMode.Open, System.IO.FileAccess.Read);
-				FileStream fs2 = new FileStream(this.TBFileToCompare2.Text, System.IO.FileMode.Open, System.IO.FileAccess.Read);
+				FileStream fs2 = null;
+				byte[] data1, data2;
+				try
+				{
+				fs2 = new FileStream(this.TBFileToCompare2.Text, System.IO.FileMode.Open, System.IO.FileAccess.Read);
 				StreamReader sr1 = new StreamReader(fs1);
 				StreamReader sr2 = new StreamReader(fs2);
 				// An end value of "0" means "up to the length of the shorter file".
@@ -232,11 +236,11 @@ namespace Projektsoftware
 				{
 					if (sr1.BaseStream.Length > sr2.BaseStream.Length)
 					{
-						endx = (int)MIT_FUNCTIONS.General.convertToInt32(sr2.BaseStream.Length);
+						endx = (int)MIT_FUNCTIONS.General.convertToInt32(sr2.BaseStream.Length - 1);
 					}
 					else
 					{
-						endx = (int)MIT_FUNCTIONS.General.convertToInt32(sr1.BaseStream.Length);
+						endx = (int)MIT_FUNCTIONS.General.convertToInt32(sr1.BaseStream.Length - 1);
 					}
 				}
 				else
@@ -249,8 +253,8 @@ namespace Projektsoftware
 				this.ProgressCompare.Maximum = endx;
 				this.ProgressCompare.Value = bx;
 				this.LabelCompare.Text = "(" + bx + " / " + endx + " )";
-				byte[] data1 = new byte[endx + 1];
-				byte[] data2 = new byte[endx + 1];
+				data1 = new byte[endx + 1];
+				data2 = new byte[endx + 1];
 				// The readers are used only for their BaseStream, so bytes are read raw with no
 				// text decoding. Each buffer is filled at the same index as the file position.
 				sr1.BaseStream.Position = bx;
@@ -259,6 +263,15 @@ namespace Projektsoftware
 				sr2.BaseStream.Position = bx;
 				sr2.BaseStream.Read(data2, bx, laenge);
 				sr2.Close();
+				}
+				finally
+				{
+					fs1.Close();
+					if (fs2 != null)
+					{
+						fs2.Close();
+					}
+				}
 				string diffs = "";
 				for (int i = bx; i <= endx; i++)
 				{
