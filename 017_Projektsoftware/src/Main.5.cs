@@ -154,6 +154,8 @@ namespace Projektsoftware
             int RowCount = -1;
             String[] sSeps;
             int i;
+            try
+            {
             while (!sr.EndOfStream)
             {
                 // RowCount counts every line, including lines with an unexpected number of fields,
@@ -185,7 +187,11 @@ namespace Projektsoftware
                     }
                 }
             }
-            sr.Close();
+            }
+            finally
+            {
+                sr.Close();
+            }
             // work starts as a copy, so data stays unchanged for CalculateZeroData.
             int[,] work = (int[,])(data.Clone());
 
