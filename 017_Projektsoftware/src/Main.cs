@@ -356,7 +356,7 @@ namespace Projektsoftware
                 List<string> AryPriCurr = new List<string>();
 
                 if (Stations != null)
-                    FormSheet.GetComments(Stations.Count);
+                    AryPriCurr = FormSheet.GetComments(Stations.Count);
 
                 SetStatus(MyResources.GetString("IDS_STAT_EXPORT_AS_PDF"));
                 SetWaitingCursor();
