@@ -446,10 +446,11 @@ namespace Projektsoftware
                         WebProxy.Credentials = new System.Net.NetworkCredential(textProxyUser.Text.Trim(), textProxyPassword.Text.Trim());
                     }
                     // GMapProvider.WebProxy is static, so the proxy applies to all map providers
-                    // in the process, not only this control. It is set only when a server is given
-                    // and the port text is not "0".
+                    // in the process, not only this control. It is cleared when no server is given
+                    // or the port text is "0".
                     GMapProvider.WebProxy = WebProxy;
                 }
+                else GMapProvider.WebProxy = EmptyWebProxy.Instance;
 	            MyGMap.MinZoom = 3;
 	            MyGMap.MaxZoom = 22;
                 // The designer leaves Zoom at 0, below MinZoom. These two lines lift it into
@@ -529,6 +530,7 @@ namespace Projektsoftware
                     }
                     GMapProvider.WebProxy = WebProxy;
                 }
+                else GMapProvider.WebProxy = EmptyWebProxy.Instance;
                 MyGMap.MinZoom = 3;
                 MyGMap.MaxZoom = 22;
                 if (MyGMap.Zoom < MyGMap.MinZoom) MyGMap.Zoom = MyGMap.MinZoom;

@@ -29,7 +29,16 @@ namespace GMap.NET.MapProviders
     public class GMapProvider
     {
         /// <summary>The proxy the tile requests would take.</summary>
-        public static System.Net.IWebProxy WebProxy;
+        public static System.Net.IWebProxy WebProxy = EmptyWebProxy.Instance;
+    }
+
+    /// <summary>No proxy: the requests go straight to the server.</summary>
+    public sealed class EmptyWebProxy : System.Net.IWebProxy
+    {
+        public static readonly EmptyWebProxy Instance = new EmptyWebProxy();
+        public System.Net.ICredentials Credentials { get; set; }
+        public Uri GetProxy(Uri InUri) { return InUri; }
+        public bool IsBypassed(Uri InUri) { return true; }
     }
 
     public class GoogleMapProvider : GMapProvider
