@@ -26,7 +26,7 @@ namespace Projektsoftware
 
             ToChange.SetMeasProcs(SynchronizeMP(PC.GetMeasProcs(), USB.GetMeasProcs()));
             ToChange.SetDataSets(SynchronizeDS(PC.GetDataSets(), USB.GetDataSets(), LastSync));
-            if (SyncFromLocal) ToChange.SetRawDatas(USB.GetRawDatas()); //wird leider immer mit USB-Version synchronisiert ^^
+            ToChange.SetRawDatas(SynchronizeRD(PC.GetRawDatas(), USB.GetRawDatas(), LastSync));
             ToChange.SetLastPCSync(DateTime.Now);
             return ToChange;
         }
