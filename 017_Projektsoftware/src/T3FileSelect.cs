@@ -31,9 +31,15 @@ namespace Projektsoftware
             string DeviceNo = "";
             string FriendlyName = "";
 
-            MyInputFile.ReadDeviceNumber(ref DeviceNo);
-            MyInputFile.ReadFriendlyName(ref FriendlyName);
-            MyInputFile.CloseFileReader();
+            try
+            {
+                MyInputFile.ReadDeviceNumber(ref DeviceNo);
+                MyInputFile.ReadFriendlyName(ref FriendlyName);
+            }
+            finally
+            {
+                MyInputFile.CloseFileReader();
+            }
 
             int DevNoIdx = -1;
             for (int i = 0; i < T3Devs.Count; i++)
