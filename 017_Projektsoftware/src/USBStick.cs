@@ -226,6 +226,7 @@ namespace Projektsoftware
                 if (DataSets[datasetcounter].getID() == ID)
                 {
                     DataSets.RemoveAt(datasetcounter);
+                    datasetcounter--;
                 }
             }
             // NewData is set even if no dataset had this ID.
