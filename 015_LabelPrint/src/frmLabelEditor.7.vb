@@ -116,7 +116,7 @@ Partial Public Class frmLabelEditor
                 If TypeOf (controle) Is PictureBox Then
                     resizeImage(controle, scaler.MilimetersToPixels(width, dpi), scaler.MilimetersToPixels(height, dpi))
                 End If
-                If controle.Location.X > 0 And controle.Location.Y > 0 Then
+                If controle.Location.X > 0 Or controle.Location.Y > 0 Then
                     controle.Location = New Point(scaler.MilimetersToPixels(controle.Location.X, dpi), scaler.MilimetersToPixels(controle.Location.Y, dpi))
                 End If
             End If
