@@ -50,6 +50,7 @@ namespace Sync.Common.Tests
             Assert.Null(XPath.SubPath("/x/b", "/a"));
             Assert.True(XPath.IsParentOf("/A", "/a/b"));
             Assert.False(XPath.IsParentOf("/a", "/a"));
+            Assert.True(XPath.IsParentOf("/a/", "/a/b"));
         }
 
         [Fact]

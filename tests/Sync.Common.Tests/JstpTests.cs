@@ -78,6 +78,24 @@ namespace Sync.Common.Tests
         }
 
         [Fact]
+        public void TcpCarriesALongMessageWhole()
+        {
+            var server = Serve("127.0.0.1:47313", JstpType.Sockets, new EchoService());
+            var client = Serve("127.0.0.1:47314", JstpType.Sockets);
+            try
+            {
+                var text = new string('x', 1 << 20);
+                var resp = client.Invoke(server.Name, "echo", JNode.Create(new { text }), 10000);
+                Assert.Equal(text, (string)resp["data"]["text"]);
+            }
+            finally
+            {
+                client.Uninit();
+                server.Uninit();
+            }
+        }
+
+        [Fact]
         public void InvokeToAnAbsentHostTimesOut()
         {
             var client = Serve("sync-test-lonely", JstpType.Pipes);
