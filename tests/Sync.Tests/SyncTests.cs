@@ -149,6 +149,21 @@ namespace Sync.Tests
         }
 
         [Fact]
+        public void DownloadOverEditedFileKeepsTheEdit()
+        {
+            var m = Start();
+            var ss = Add(m, "edit", "gid:0/edit", SyncType.Both);
+            File.WriteAllText(Local("edit", "x.txt"), "old");
+            Until(() => Remote("/edit/x.txt") != null && ss.ToStatus() == SyncStatus.Completed);
+            ss.Disable();
+            File.WriteAllText(Local("edit", "x.txt"), "mine");
+            PutRemote("/edit/x.txt", new byte[] { 116, 104, 101, 105, 114, 115 });
+            ss.Enable();
+            Until(() => File.ReadAllText(Local("edit", "x.txt")) == "theirs");
+            Assert.Contains(Directory.GetFiles(Local("edit", ".calvinor-sync/backup"), "x.*", SearchOption.AllDirectories), x => File.ReadAllText(x) == "mine");
+        }
+
+        [Fact]
         public void InitReloadsPairsAndAddRejectsOverlap()
         {
             var m = Start();
