@@ -338,6 +338,53 @@ namespace Projektsoftware.Tests
         }
 
         [Fact]
+        public void SettingsKeepTheStoredUnboundLayersOnOK()
+        {
+            GeneralSettings gs = new GeneralSettings();
+            gs.setUnboundLayers(true);
+            gs.WriteSettings();
+            using (Dialogs d = new Dialogs())
+            {
+                d.Forms.Enqueue(f => ((Button)f.Controls.Find("BtnOK", true)[0]).PerformClick());
+                Click("MenuSettings_Click");
+            }
+            gs = new GeneralSettings();
+            Assert.True(gs.getUnboundLayers());
+            gs.setUnboundLayers(false);
+            gs.WriteSettings();
+        }
+
+        [Fact]
+        public void CommentsStayAfterTheFormSheetIsExported()
+        {
+            AddStick("4258", 2);
+            SelectAll();
+            FormSheet fs = Get<FormSheet>("FormSheet");
+            fs[FormSheetStyle.FirstStationRow, FormSheetStyle.LastCol] = "wet";
+            Get<SaveFileDialog>("SaveFile").FilterIndex = 1;
+            using (Dialogs d = new Dialogs()) { d.Paths.Enqueue(Path.Combine(dir, "c.xlsx")); Click("MenuSaveFormSheet_Click"); }
+            Assert.Equal("wet", fs[FormSheetStyle.FirstStationRow, FormSheetStyle.LastCol]);
+        }
+
+        [Fact]
+        public void FormSheetGivesTheL7DifferenceInMillimetres()
+        {
+            GeneralSettings gs = new GeneralSettings();
+            gs.SetUnitSystem(UnitSys.meter);
+            gs.WriteSettings();
+            USBStick usb = AddStick("4259", 0);
+            usb.AddDataSets(new List<T3DataSet> { DeviceLibraryTests.DS(1, 100, TypeDef.layerEN[2], TypeDef.axisEN[2], 300, DateTime.Now),
+                DeviceLibraryTests.DS(1, 100, TypeDef.layerEN[4], TypeDef.axisEN[2], 500, DateTime.Now),
+                DeviceLibraryTests.DS(1, 100, TypeDef.layerEN[7], TypeDef.axisEN[2], 700, DateTime.Now) });
+            Data.ReSetDataSetIDs();
+            Call("FillTable", true);
+            SelectAll();
+            // L2 30 with L4 50 and with L7 70: only the L7 row gets its difference
+            Assert.Equal(new[] { "30", "", "50", "" }, SheetRow(0).Skip(4));
+            Assert.Equal(new[] { "30", "", "70", "40" }, SheetRow(1).Skip(4));
+        }
+
+        [Fact]
         public void MapShowsAMarkerPerSelectedDataSetColouredByLayer()
         {
             AddStick("4250", 4);
@@ -420,6 +467,24 @@ namespace Projektsoftware.Tests
             using (Dialogs d = new Dialogs())
                 Call("MenuSync_DropDownItemClicked", sync, new ToolStripItemClickedEventArgs(sync.DropDownItems[sync.DropDownItems.Count - 1]));
             Assert.Equal(3, FileDataSets(usb.GetFilepath()).Count);
+        }
+
+        [Fact]
+        public void SyncKeepsTheRawDataMeasuredOnTheStick()
+        {
+            USBStick usb = AddStick("4260", 1);
+            uint err = 0;
+            // the device measured on 9 Sep after the last PC sync on 1 Sep
+            USBStick stick = new DataHandler().ReadAndReturn(usb.GetFilepath(), ref err);
+            stick.SetLastPCSync(new DateTime(2025, 9, 1));
+            T3DataSet ds = DeviceLibraryTests.DS(3, 100, TypeDef.layerEN[1], TypeDef.axisEN[1], 700, new DateTime(2025, 9, 9));
+            stick.AddDataSets(new List<T3DataSet> { ds });
+            stick.SetRawDatas(new List<T3RawData> { new T3RawData(ds, 1, 2, 3, 4, 5, 6, new UInt16[200, 24], 9) });
+            new DataHandler().WriteT3File(stick, null, stick.GetT3Settings());
+            ToolStripMenuItem sync = Get<ToolStripMenuItem>("MenuSync");
+            using (Dialogs d = new Dialogs())
+                Call("MenuSync_DropDownItemClicked", sync, new ToolStripItemClickedEventArgs(sync.DropDownItems[sync.DropDownItems.Count - 1]));
+            Assert.Single(new DataHandler().ReadAndReturn(usb.GetFilepath(), ref err).GetRawDatas());
         }
 
         [Fact]
