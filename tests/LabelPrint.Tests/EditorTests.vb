@@ -123,6 +123,31 @@ Public Class EditorTests
     End Sub
 
     <Fact>
+    Public Sub AWidthTypedForALineRunsAlongItsLength()
+        Run(Sub()
+                Answering(DialogResult.OK, Sub() editor.btnDrawLine.PerformClick(), Sub(f) CType(f, LineDialog).btnOk.PerformClick())
+                Dim line As LineShape = CType(CType(Objects()(0), ShapeContainer).Shapes(0), LineShape)
+                line.EndPoint = New Point(40, 30)
+                Invoke("addOrRemoveObjectToSelection", Objects()(0))
+                editor.txtWidth.Text = "20"
+                editor.resizeWidthOfSelectedControls()
+                Assert.Equal(New Point(76, 30), line.EndPoint)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ATextTurnedAQuarterIsDrawnInsideItsImage()
+        Run(Sub()
+                Dim text As New TurnableLabel With {.Size = New Size(20, 100)}
+                text.Text = "WWWW"
+                text.rotationAngle = 90
+                Using image As Bitmap = text.DrawAsImage()
+                    Assert.True(Enumerable.Range(image.Width \ 2, image.Width \ 2).Any(Function(x) Enumerable.Range(0, image.Height).Any(Function(y) image.GetPixel(x, y).A > 0)))
+                End Using
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub AlignsToEachOtherAndToTheLabelEdges()
         Run(Sub()
                 AddText(New Point(10, 10))

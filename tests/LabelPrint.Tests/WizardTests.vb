@@ -111,6 +111,24 @@ Public Class WizardTests
         Assert.True(dark(generator.getLabel(1)) > 3 * dark(first))
     End Sub
 
+    <Fact>
+    Public Sub TheGeneratorScalesATextAtTheLeftEdgeDown()
+        Dim edge As String = Documents & "\labels\EdgeTest.lp"
+        Run(Sub()
+                Dim editor As frmLabelEditor = NewEditor()
+                Answering(DialogResult.OK, Sub() editor.btnText.PerformClick())
+                Handle(editor, "pnlLabel_MouseDown", New MouseEventArgs(MouseButtons.Left, 1, 1, 40, 0))
+                editor.GetType().GetMethod("save", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(editor, {edge})
+                editor.Dispose()
+            End Sub)
+        Try
+            Dim generator As New LabelGenerator(edge, Nothing, 600)
+            Assert.Equal(New Point(0, 260), generator.loadLabel(edge, Nothing).Controls.OfType(Of TurnableLabel)().Single().Location)
+        Finally
+            IO.File.Delete(edge)
+        End Try
+    End Sub
+
     ''' <summary>
     ''' The PDFs that CUPS-PDF has written into ~/PDF (the home /etc/passwd gives the user, whatever HOME says).
     ''' </summary>

@@ -36,6 +36,15 @@ Public Class RssChannelTests
     End Sub
 
     <Fact>
+    Public Sub ReadsAChannelWithRepeatedChildrenAndComments()
+        Dim channel = Load("<rss version=""2.0""><channel><!-- news --><title>News</title><category>a</category><category>b</category>" &
+                           "<item><!-- first --><title>One</title></item></channel></rss>")
+        Assert.Equal("News", channel.getChannelValue("title"))
+        Assert.Equal("a", channel.getChannelValue("category"))
+        Assert.Equal("One", channel(0).value("title"))
+    End Sub
+
+    <Fact>
     Public Sub ReadsAFeedServedOverHttp()
         Dim port = New Random().Next(20000, 40000)
         Dim prefix = "http://127.0.0.1:" & port & "/"
