@@ -120,8 +120,8 @@ namespace Sync.Database.Xml
 
         /// <summary>
         /// The lock serialises saves of this store, because they share one cache file. A failed
-        /// write is only logged, and the main file keeps its last contents because Flush is
-        /// skipped.
+        /// write is logged and rethrown, and the main file keeps its last contents because Flush
+        /// is skipped.
         /// </summary>
         internal static void Dump(DataManager dm, XmlCtrlStore s, IXmlDataFile db)
         {
@@ -143,6 +143,7 @@ namespace Sync.Database.Xml
                 {
                     Log.w(err, "Dump {0}", s.MetaPath);
                     w.Close();
+                    throw;
                 }
             }
         }
