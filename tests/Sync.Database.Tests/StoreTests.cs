@@ -97,6 +97,20 @@ namespace Sync.Database.Tests
             Assert.False(File.Exists(Path.Combine(metaPath, "meta.dat")));
         }
 
+        [Fact]
+        public void FailedMoveKeepsTheItemDeletable()
+        {
+            var ss = Dm.CreateSyncStore(Path.Combine(Dir, "s2"), 7, "F1", "/s", XUri.Parse("gid:0/S"), "Both");
+            var dir = ss.Ltr.CreateItem(ss.Ltr.GetRoot(), "d", FileTypes.Directory, 0, 0, "", 0);
+            ss.Ltr.CreateItem(dir, "y.txt", 0, 1, 2, "", 3);
+            var x = ss.Ltr.CreateItem(ss.Ltr.GetRoot(), "x.txt", 0, 1, 2, "", 3);
+            Assert.False(ss.Ltr.MoveTo(x.Id, "d/y.txt"));
+            Assert.Equal("x.txt", x.Name);
+            Assert.Same(x, ss.Ltr.DeleteItem(x.Id));
+            Assert.Null(ss.Ltr.FindByPath("x.txt"));
+            ss.Close();
+        }
+
         string Reload(string metaPath, long uid, string fsId, XUri uri)
         {
             var ss = Dm.LoadSyncStore(metaPath, uid, fsId, "/s", uri, "Both");
