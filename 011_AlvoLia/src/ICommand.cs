@@ -73,12 +73,12 @@ namespace AlvoLia
         }
 
         /// <summary>
-        /// Sends first, then opens a server pipe for the reply. The reply is read only if the
-        /// request was written.
+        /// Opens the server pipe for the reply before sending, so a quick reply finds it. The reply
+        /// is read only if the request was written.
         /// </summary>
         public bool postCommand()
         {
-            if (sendMsg() && recevieMsg())
+            if (recevieMsg())
                 return true;
             else
             {
@@ -87,17 +87,19 @@ namespace AlvoLia
         }
 
         /// <summary>
-        /// Blocks with no timeout until the client connects back; if the client never replies, the
-        /// calling thread waits forever. Lines are joined without separators until the client
-        /// closes the pipe.
+        /// Waits up to reqstTimeout for the client to connect back. Lines are joined without
+        /// separators until the client closes the pipe.
         /// </summary>
         private bool recevieMsg()
         {
             try
             {
-                using (NamedPipeServerStream pipeServer = new NamedPipeServerStream("calvinor-excel-x64-process-main-pipe", PipeDirection.In))
+                using (NamedPipeServerStream pipeServer = new NamedPipeServerStream("calvinor-excel-x64-process-main-pipe", PipeDirection.In, 1, PipeTransmissionMode.Byte, PipeOptions.Asynchronous))
                 {
-                    pipeServer.WaitForConnection();
+                    IAsyncResult ar = pipeServer.BeginWaitForConnection(null, null);
+                    if (!sendMsg() || !ar.AsyncWaitHandle.WaitOne(reqstTimeout))
+                        return false;
+                    pipeServer.EndWaitForConnection(ar);
                     using (StreamReader sr = new StreamReader(pipeServer))
                     {
                         string content = "";

@@ -82,11 +82,12 @@ namespace EldaVia
         }
 
         /// <summary>
-        /// Send must succeed before listening starts; any failure in either step gives false.
+        /// Listening starts before the send, so a quick reply finds the pipe; any failure in either
+        /// step gives false.
         /// </summary>
         public bool postCommand()
         {
-            if (!this.sendMsg() || !this.recevieMsg())
+            if (!this.recevieMsg())
             {
                 return false;
             }
@@ -95,7 +96,7 @@ namespace EldaVia
         }
 
         /// <summary>
-        /// Blocks until the client connects back, with no timeout, then reads until the client
+        /// Waits up to reqstTimeout for the client to connect back, then reads until the client
         /// closes its end. Any exception, including malformed JSON thrown by decodeJson, gives
         /// false.
         /// </summary>
@@ -105,10 +106,13 @@ namespace EldaVia
             try
             {
                 // 打开命名管道，接收数据
-                using (NamedPipeServerStream pipeServer = new NamedPipeServerStream("calvinor-outlook-x64-process-main-pipe", PipeDirection.In))
+                using (NamedPipeServerStream pipeServer = new NamedPipeServerStream("calvinor-outlook-x64-process-main-pipe", PipeDirection.In, 1, PipeTransmissionMode.Byte, PipeOptions.Asynchronous))
                 {
                     // 等待客户端连接
-                    pipeServer.WaitForConnection();
+                    IAsyncResult ar = pipeServer.BeginWaitForConnection(null, null);
+                    if (!this.sendMsg() || !ar.AsyncWaitHandle.WaitOne(reqstTimeout))
+                        return false;
+                    pipeServer.EndWaitForConnection(ar);
                     // 读取接收到的消息
                     using (StreamReader reader = new StreamReader(pipeServer))
                     {
