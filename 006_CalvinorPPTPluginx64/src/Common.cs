@@ -47,10 +47,8 @@ namespace CalvinorPPTPlugin_x64
                 XmlElement rsEle = (XmlElement)doc.DocumentElement.SelectSingleNode("appSettings");
                 foreach (var node in rsEle.ChildNodes)
                 {
-                    // The cast assumes every child is an element; a comment node inside
-                    // appSettings throws, and then every lookup gives an empty string.
-                    XmlElement ele = (XmlElement)node;
-                    if (ele.GetAttribute("key") == keyName)
+                    XmlElement ele = node as XmlElement;
+                    if (ele != null && ele.GetAttribute("key") == keyName)
                         return ele.GetAttribute("value");
                 }
 
