@@ -166,6 +166,18 @@ namespace AlvoLia.Tests
         }
 
         [Fact]
+        public void OnOldExcelAChangeEnablesTheButtonAgain()
+        {
+            Connect("12.0");
+            CommandBarButton button = (CommandBarButton)application.ActiveWorkbook.CommandBars["Standard"].Controls["上传至网盘"];
+            application.DoubleClick();
+            Assert.False(button.Enabled);
+
+            application.SendKeys("1");
+            Assert.True(button.Enabled);
+        }
+
+        [Fact]
         public void AClientThatDoesNotAnswerIsStartedFromItsInstallPath()
         {
             Connect();

@@ -99,6 +99,15 @@ namespace DocumentExport.Tests
         }
 
         [Fact]
+        public void RefusesToExportAnUnsupportedFileToPdf()
+        {
+            string pdf = Txt() + ".pdf";
+            File.Delete(pdf);
+            Assert.Equal(Result(ConversionResult.wrongFileType), Run("--2pdf", "-i", Txt(), "-o", pdf));
+            Assert.False(File.Exists(pdf));
+        }
+
+        [Fact]
         public void PrintsAWordDocumentToAFile()
         {
             string outfile = Path.Combine(Dir, "word.out");

@@ -75,6 +75,16 @@ namespace Metrics.Tests
         }
 
         [Fact]
+        public void TheSearchTakesAnUnderscoreLiterally()
+        {
+            EmailsViewer viewer = Field<EmailsViewer>(m_form, "emailsViewer");
+            // "t_1" would match "Subject 1" if the underscore stood for any character
+            Field<TextBox>(viewer, "txtSearch").Text = "t_1";
+            Call(viewer, "txtSearch_KeyDown", null, new KeyEventArgs(Keys.Enter));
+            Assert.Empty(ListedEmails(m_form));
+        }
+
+        [Fact]
         public void IncrementsAndUnitsRedrawTheCharts()
         {
             SelectTab(m_form, 6);

@@ -145,6 +145,14 @@ namespace Sync.Win.Service.Tests
         }
 
         [Fact]
+        public void AnUnknownCommandEndsWithItsErrorCode()
+        {
+            var p = Process.Start(new ProcessStartInfo(Exe, "stop pipes client " + Root) { UseShellExecute = false });
+            Assert.True(p.WaitForExit(30000));
+            Assert.Equal(-2 & 0xff, p.ExitCode);
+        }
+
+        [Fact]
         public void AddSyncRejectsAnUnknownSyncOrScheduleType()
         {
             Start();
