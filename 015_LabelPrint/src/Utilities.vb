@@ -190,6 +190,7 @@ Public Class Utilities
     Public Sub PopulateTree(ByVal dir As String, ByVal parent As TreeNode, ByVal tv As TreeView, ByVal undoMemory As List(Of List(Of String)), ByVal documents As String)
         Dim node As New TreeNode(If(parent Is Nothing, "labels", Path.GetFileName(dir.TrimEnd("\"c, "/"c))))
         node.Tag = "folder"
+        node.Name = node.Text
         If parent Is Nothing Then tv.Nodes.Add(node) Else parent.Nodes.Add(node)
         Dim deleted As New List(Of String)
         If undoMemory IsNot Nothing Then deleted = undoMemory.SelectMany(Function(actions) actions).Select(Function(action) action.Split("|")(0)).ToList()
@@ -197,7 +198,7 @@ Public Class Utilities
             If Not deleted.Contains(node.FullPath & "\" & Path.GetFileName(folder)) Then PopulateTree(dir.TrimEnd("\"c) & "\" & Path.GetFileName(folder), node, tv, undoMemory, documents)
         Next
         For Each file As String In Directory.GetFiles(dir, "*.lp")
-            If Not deleted.Contains(node.FullPath & "\" & Path.GetFileName(file)) Then node.Nodes.Add(New TreeNode(Path.GetFileName(file)) With {.Tag = "file"})
+            If Not deleted.Contains(node.FullPath & "\" & Path.GetFileName(file)) Then node.Nodes.Add(New TreeNode(Path.GetFileName(file)) With {.Tag = "file", .Name = Path.GetFileName(file)})
         Next
     End Sub
 #End Region
