@@ -248,6 +248,6 @@ Public Class frmRegister
 
     Private Sub frmRegister_Paint(sender As Object, e As PaintEventArgs) Handles MyBase.Paint
         ' The form has no system border, so a black border is drawn on each paint.
-        ControlPaint.DrawBorder(e.Graphics, e.ClipRectangle, Color.Black, ButtonBorderStyle.Solid)
+        ControlPaint.DrawBorder(e.Graphics, Me.ClientRectangle, Color.Black, ButtonBorderStyle.Solid)
     End Sub
 End Class
