@@ -298,6 +298,43 @@ Public Class EditorTests
     End Sub
 
     <Fact>
+    Public Sub SizeAndPlaceBoxesSkipTextThatIsNoNumber()
+        Run(Sub()
+                AddText(New Point(10, 10))
+                Dim text As Control = Objects()(0)
+                Dim before As Rectangle = text.Bounds
+                For Each box In {editor.txtWidth, editor.txtHeigth, editor.txtLeft, editor.txtTop}
+                    box.Text = "12 mm"
+                Next
+                editor.resizeWidthOfSelectedControls()
+                editor.resizeHeigthOfSelectedControls()
+                editor.relocateSelectedControlsToLeft()
+                editor.relocateSelectedControlsToTop()
+                Assert.Equal(before, text.Bounds)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ALabelNameKeepsTheDotsBeforeItsExtension()
+        Dim file As String = Documents & "/labels/Shelf.v2.lp"
+        Try
+            Run(Sub()
+                    AddText(New Point(38, 19))
+                    Invoke("save", Documents & "\labels\Shelf.v2.lp")
+                    Dim loaded As New frmLabelEditor("903785446")
+                    loaded.MdiParent = Main
+                    loaded.Show()
+                    loaded.loadLabel(Documents & "\labels\Shelf.v2.lp")
+                    editor.Dispose()
+                    editor = loaded
+                    Assert.Equal("Shelf.v2", editor.lblLabelName.Text)
+                End Sub)
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ExitAsksToSaveAChangedLabel()
         Run(Sub() AddText(New Point(10, 10)))
         Dim seen = Answering(DialogResult.Cancel, Sub() editor.btnExit.PerformClick())

@@ -58,4 +58,45 @@ Public Class UtilitiesTests
             Directory.Delete(folder, True)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub YesAndNoButtonsAnswerAYesNoQuestion()
+        Dim click = Function(pick As Func(Of frmMessagebox, Button)) As DialogResult
+                        Dim box As New frmMessagebox
+                        Dim timer As New Windows.Forms.Timer With {.Interval = 100}
+                        AddHandler timer.Tick, Sub()
+                                                   timer.Stop()
+                                                   pick(box).PerformClick()
+                                                   If box.DialogResult = DialogResult.None Then box.DialogResult = DialogResult.Cancel
+                                               End Sub
+                        timer.Start()
+                        Return box.showMessagebox("Save?", "Save", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+                    End Function
+        Run(Sub()
+                Assert.Equal(DialogResult.Yes, click(Function(b) b.btnButton2))
+                Assert.Equal(DialogResult.No, click(Function(b) b.btnButton3))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub RedoingTheDeletionOfANestedFolderDeletesItAtClose()
+        Dim folder As String = Documents & "/labels/RedoTest"
+        Directory.CreateDirectory(folder & "/inner")
+        File.WriteAllText(folder & "/inner/b.lp", "<LabelFile/>")
+        Try
+            Run(Sub()
+                    Dim dialog As New frmOpenDialog
+                    dialog.Show()
+                    dialog.tvManager.SelectedNode = dialog.tvManager.Nodes(0).Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "RedoTest")
+                    Answering(DialogResult.Yes, Sub() dialog.btnDelete.PerformClick())
+                    dialog.btnUndo.PerformClick()
+                    dialog.btnRedo.PerformClick()
+                    Assert.DoesNotContain("RedoTest", dialog.tvManager.Nodes(0).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
+                    Answering(DialogResult.OK, Sub() dialog.Close())
+                End Sub)
+            Assert.False(Directory.Exists(folder))
+        Finally
+            If Directory.Exists(folder) Then Directory.Delete(folder, True)
+        End Try
+    End Sub
 End Class
