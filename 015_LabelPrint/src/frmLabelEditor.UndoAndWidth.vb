@@ -305,13 +305,13 @@ Partial Public Class frmLabelEditor
 
                 If TypeOf thing Is ShapeContainer Then
                     For Each aLine As LineShape In thing.Shapes
-                        Dim Himmm As Integer = calculateDifference(aLine.StartPoint.X, aLine.EndPoint.X)
+                        Dim horizontalDifference As Integer = calculateDifference(aLine.StartPoint.X, aLine.EndPoint.X)
 
-                        If width <> Math.Abs(Himmm) Then
+                        If width <> Math.Abs(horizontalDifference) Then
                             ' The undo entry is added before the points change, so it records the
                             ' old line.
                             undoController.AddItem(thing, "lineChanged")
-                            If Himmm > 0 Then
+                            If horizontalDifference > 0 Then
                                 aLine.EndPoint = New Point(aLine.StartPoint.X - width, aLine.EndPoint.Y)
                             Else
                                 aLine.EndPoint = New Point(aLine.StartPoint.X + width, aLine.EndPoint.Y)
