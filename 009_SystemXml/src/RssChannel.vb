@@ -80,12 +80,12 @@ Public Class RssChannel
         Get
             If index < 0 Or index > _itemArray.Count - 1 Then Throw New Exception("Index is out of range.")
             Dim value As RssItem
-            Dim blah As Object
-            blah = _itemArray.Item(index)
-            If blah Is Nothing Then
+            Dim entry As Object
+            entry = _itemArray.Item(index)
+            If entry Is Nothing Then
                 Return value
             Else
-                Return blah
+                Return entry
             End If
         End Get
     End Property

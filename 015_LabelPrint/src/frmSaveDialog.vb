@@ -254,16 +254,16 @@ Public Class frmSaveDialog
             'this will add values to the redo
             redoMemory.Add(newF)
             'and this will reset de undomemory
-            Dim zoh As String = ("In Redo" & vbCrLf)
+            Dim history As String = ("In Redo" & vbCrLf)
             For Each s As String In redoMemory(0)
-                zoh += s & vbCrLf
+                history += s & vbCrLf
             Next
-            zoh += vbCrLf
-            zoh += ("In Undo" & vbCrLf)
+            history += vbCrLf
+            history += ("In Undo" & vbCrLf)
             For Each s As String In undoMemory(undoMemory.Count - 1)
-                zoh += s & vbCrLf
+                history += s & vbCrLf
             Next
-            System.Diagnostics.Debug.WriteLine(zoh)
+            System.Diagnostics.Debug.WriteLine(history)
             undoMemory.RemoveAt(undoMemory.Count - 1)
 
 
