@@ -201,6 +201,19 @@ Public Class Utilities
             If Not deleted.Contains(node.FullPath & "\" & Path.GetFileName(file)) Then node.Nodes.Add(New TreeNode(Path.GetFileName(file)) With {.Tag = "file", .Name = Path.GetFileName(file)})
         Next
     End Sub
+
+    ''' <summary>
+    ''' Points the undo and redo entries under a renamed folder (oldPrefix) at its new path.
+    ''' </summary>
+    Public Sub updateUndoPaths(ByVal memories As IEnumerable(Of List(Of String)), ByVal oldPrefix As String, ByVal newPrefix As String)
+        For Each undoElement As List(Of String) In memories
+            For k As Integer = 0 To undoElement.Count - 1
+                If undoElement(k).StartsWith(oldPrefix, StringComparison.Ordinal) Then
+                    undoElement(k) = newPrefix & undoElement(k).Substring(oldPrefix.Length)
+                End If
+            Next
+        Next
+    End Sub
 #End Region
 
 #Region "Images"

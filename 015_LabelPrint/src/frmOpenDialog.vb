@@ -313,7 +313,7 @@ Public Class frmOpenDialog
                     FileIO.FileSystem.RenameDirectory(pathToDocuments & "\ALP\" & tvManager.SelectedNode.FullPath, newName)
 
                     Call editManager(newName)
-                    Call updateUndoPaths(oldPath & "\", tvManager.SelectedNode.FullPath & "\")
+                    Call util.updateUndoPaths(undoMemory.Concat(redoMemory), oldPath & "\", tvManager.SelectedNode.FullPath & "\")
                 Else
                     Call renameErrorRetry()
                 End If
@@ -326,16 +326,6 @@ Public Class frmOpenDialog
         ' Name is kept equal to Text because redo looks nodes up by Name.
         tvManager.SelectedNode.Name = newname
         tvManager.SelectedNode.Text = newname
-    End Sub
-
-    Private Sub updateUndoPaths(oldPrefix As String, newPrefix As String)
-        For Each undoElement As List(Of String) In undoMemory.Concat(redoMemory)
-            For k As Integer = 0 To undoElement.Count - 1
-                If undoElement(k).StartsWith(oldPrefix, StringComparison.Ordinal) Then
-                    undoElement(k) = newPrefix & undoElement(k).Substring(oldPrefix.Length)
-                End If
-            Next
-        Next
     End Sub
 
     Private Sub recordChildren(node As TreeNode, actions As List(Of String))

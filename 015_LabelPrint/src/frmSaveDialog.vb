@@ -339,7 +339,7 @@ Public Class frmSaveDialog
                     Dim oldPath As String = tvManager.SelectedNode.FullPath
                     FileIO.FileSystem.RenameDirectory(pathToDocuments & "\ALP\" & tvManager.SelectedNode.FullPath, newName)
                     editManager(newName)
-                    updateUndoPaths(oldPath & "\", tvManager.SelectedNode.FullPath & "\")
+                    util.updateUndoPaths(undoMemory.Concat(redoMemory), oldPath & "\", tvManager.SelectedNode.FullPath & "\")
                 Else
                     renameErrorRetry()
 
@@ -358,16 +358,6 @@ Public Class frmSaveDialog
             .Name = newname
             .Text = newname
         End With
-    End Sub
-
-    Private Sub updateUndoPaths(oldPrefix As String, newPrefix As String)
-        For Each undoElement As List(Of String) In undoMemory.Concat(redoMemory)
-            For k As Integer = 0 To undoElement.Count - 1
-                If undoElement(k).StartsWith(oldPrefix, StringComparison.Ordinal) Then
-                    undoElement(k) = newPrefix & undoElement(k).Substring(oldPrefix.Length)
-                End If
-            Next
-        Next
     End Sub
 
     Private Sub renameErrorRetry()
