@@ -114,15 +114,16 @@ namespace Sync.Database.Jdb.Impls
         }
         /// <summary>
         /// Renames the node to the last segment of the target path and reparents it under the node
-        /// found at that path. The node, its old parent and its new parent are then all rewritten.
+        /// found at the folder part of that path. The node, its old parent and its new parent are
+        /// then all rewritten; a rename in place rewrites the one parent with both changes.
         /// </summary>
         public bool MoveTo(long id, string path)
         {
             lock (m_seedMetux)
             {
-                var newParent = FindByPath(path) as MJDBLTRI;
+                var newParent = FindByPath(XPath.GetDirectory(path)) as MJDBLTRI;
                 var curNode = InternalGet(id);
-                var curParent = InternalGet(curNode.Pid);
+                var curParent = curNode.Pid == newParent.Id ? newParent : InternalGet(curNode.Pid);
                 // The old name is kept so it can be removed from the old parent after curNode.Name
                 // has been overwritten.
                 var tempPath = curNode.Name;
