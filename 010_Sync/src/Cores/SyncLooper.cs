@@ -35,10 +35,9 @@ namespace Sync.Cores
         SyncSchedule2 Ctx;
 
         /// <summary>
-        /// True whenever the status is anything other than Stopping, which is how OnStop in the
-        /// schedule reads it.
+        /// True from Quit until the quit message is handled.
         /// </summary>
-        public bool IsStopping { get { lock (this.m_metux) { return Status != LooperStatus.Stopping; } } }
+        public bool IsStopping { get { lock (this.m_metux) { return Status == LooperStatus.Stopping; } } }
         public bool IsStoped { get { return Status == LooperStatus.Stoped; } }
         public bool IsReady { get { return Status == LooperStatus.Exited || Status == LooperStatus.Normal; } }
         public bool IsPaused { get { return Status == LooperStatus.Paused; } }

@@ -389,9 +389,8 @@ namespace Sync.Cores
 
         protected void OnStop()
         {
-            // Shutdown and quit run only while IsStopping is true; that getter is true whenever
-            // the looper status is not Stopping.
-            if (Looper.IsStopping) {
+            // Shutdown and quit run only once, while the looper is not yet stopping.
+            if (!Looper.IsStopping) {
                 Engine.Stop();
                 Transfer.Stop();
                 Control.Stop();
