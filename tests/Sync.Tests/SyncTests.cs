@@ -251,6 +251,12 @@ namespace Sync.Tests
             ss.PostMessage(resume);
             resume.Wait();
             Until(() => Remote("/pause/x.txt") != null);
+
+            // paused again, it is disabled without a hang
+            ss.PostMessage(new Message("ss.Pause"));
+            Until(() => ss.Looper.IsPaused);
+            Assert.True(System.Threading.Tasks.Task.Run(() => ss.Disable()).Wait(10000));
+            Assert.False(ss.Enabled);
         }
 
         [Fact]

@@ -91,8 +91,9 @@ namespace Sync.Cores
 
         public void Stop()
         {
-            // Stop is only queued for a running loop; Join then waits for the thread to exit.
-            if (Status == LooperStatus.Running)
+            // Stop is only queued for a running or paused loop; Join then waits for the thread to
+            // exit.
+            if (Status == LooperStatus.Running || IsPaused)
                 PostMessage(new Message("ss.Stop"));
             if (m_thread != null) {
                 m_thread.Join();
@@ -183,7 +184,9 @@ namespace Sync.Cores
                         default:
                             break;
                     }
-                    Dispatch(it);
+                    // A false result, from quit, ends the pause and the loop.
+                    if (!Dispatch(it))
+                        return false;
                 } catch (XError ex) {
                     if (ex.Stat != "LERR_LOOPER_QUITED")
                         Log.w(ex, "Schedule Fatal");
