@@ -260,6 +260,24 @@ namespace Sync.Tests
         }
 
         [Fact]
+        public void MemoryRemoteTreeMovesAFileWholeOrNotAtAll()
+        {
+            var ss = Add(Start(), "mem", "gid:0/mem", SyncType.Up);
+            var rfs = new Sync.Impls.MRfs(ss) { Root = new Sync.Impls.MRFI { Name = "Root" } };
+            Func<string, XUri> uri = p => XUri.Parse("gid:0/mem/" + p);
+            RFileInfo rfi;
+            foreach (var p in new[] { "a/f.txt", "a/h.txt", "b/g.txt" })
+                rfs.Create(uri(p), 0, 0, 1, 0, 0, 0, 0);
+
+            Assert.True(rfs.MoveFileTo(uri("a/f.txt"), out rfi, uri("b/f.txt")).Succeed());
+            Assert.True(rfs.RemoveFile(uri("b/f.txt")).Succeed());
+            Assert.Null(rfs.GetInfo(uri("b/f.txt")));
+            // onto a taken name: the source stays as it was
+            Assert.False(rfs.MoveFileTo(uri("a/h.txt"), out rfi, uri("b/g.txt")).Succeed());
+            Assert.Equal("h.txt", rfs.GetInfo(uri("a/h.txt")).Name);
+        }
+
+        [Fact]
         public void DailyScheduleWaitsForNextDay()
         {
             var m = Start();

@@ -75,8 +75,7 @@ namespace Sync.Impls
                 // in Stat, so listeners always see a matching pair.
                 Ctrl.Ctx.SendMessage(new Message("ss.down.Start", it));
                 var dl = Manager.CreateDownload(it, Ctrl);
-                // Proc is set but never invoked by MDownloadProcesser, so DoneDownload fires only
-                // if something else calls it.
+                // MDownloadProcesser calls Proc when it has run.
                 dl.Proc = new DoneDownloadProc(DoneDownload);
                 // The TryAdd result is ignored, so reposting a queued id still reports true.
                 Manager.PostDownload(dl);

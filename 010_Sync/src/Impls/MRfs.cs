@@ -107,13 +107,12 @@ namespace Sync.Impls
                 G.Verify(fiSrc != null, "LERR_INVALID_URI");
                 var fiHdSrc = fiSrc.Parent;
                 var srcName = fiSrc.Name;
-                // The name is changed before insertion, so on a name clash the source keeps the
-                // new name and remains under its old parent.
-                fiSrc.Name = dstName;
                 // Adds first and removes from the old parent second, so a failed add leaves the
-                // node reachable at its source path.
+                // node reachable at its source path, under its old name.
                 if (fiDst.TryAddChild(dstName, fiSrc))
                 {
+                    fiSrc.Name = dstName;
+                    fiSrc.Parent = fiDst;
                     fiHdSrc.TryRemoveChild(srcName);
                     Ctx.CreateRecord(src, OpType.UpRFileMoveTo, XResult.OK, 0, 0, dst);
                     Log.d("[Rfs.MoveFileTo] {0} => {1}", src, dst);

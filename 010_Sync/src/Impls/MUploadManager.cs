@@ -100,8 +100,8 @@ namespace Sync.Impls
 
         private void DoneUpload(UploadItem up)
         {
-            // Posts the Done message, unlike downloads, which send theirs. Proc is never called by
-            // MUploadProcesser itself.
+            // Posts the Done message, unlike downloads, which send theirs. MUploadProcesser calls
+            // Proc when it has run.
             Ctrl.Ctx.PostMessage(new Message("ss.up.Done", up));
         }
 

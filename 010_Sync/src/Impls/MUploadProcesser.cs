@@ -27,8 +27,8 @@ namespace Sync.Impls
         }
 
         /// <summary>
-        /// Copies the local file into the remote tree at once. Fails if the local path is not
-        /// present in MLfs.
+        /// Copies the local file into the remote tree at once, then Proc reports the upload done.
+        /// Fails if the local path is not present in MLfs.
         /// </summary>
         public void Execute()
         {
@@ -54,6 +54,7 @@ namespace Sync.Impls
                 SMTime = fiDst.RSMTime,
             };
             Ctx.Stat = XResult.OK;
+            Proc(Ctx);
         }
 
         public void Wait()

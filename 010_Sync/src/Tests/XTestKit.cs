@@ -24,22 +24,22 @@ namespace Sync.Tests
     public class XTestKit
     {
         /// <summary>
-        /// Each Verify call asserts internally, so a mismatch throws rather than returning false;
-        /// the bool results are ignored here.
+        /// Each Verify call asserts internally, and a false result, such as an entry the XML does
+        /// not list, is asserted here, so a mismatch throws.
         /// </summary>
         public static bool VerifyContext(SyncContext ctx, XmlElement e)
         {
             XmlElement lfs_e = XmlKit.SelectSingle(e, "lfs");
-            VerifyLfs(ctx, lfs_e);
+            M.IsTrue(VerifyLfs(ctx, lfs_e));
 
             XmlElement rfs_e = XmlKit.SelectSingle(e, "rfs");
-            VerifyRfs(ctx, rfs_e);
+            M.IsTrue(VerifyRfs(ctx, rfs_e));
 
             XmlElement ltr_e = XmlKit.SelectSingle(e, "ltr");
-            VerifyLtr(ctx, ltr_e);
+            M.IsTrue(VerifyLtr(ctx, ltr_e));
 
             XmlElement opq_e = XmlKit.SelectSingle(e, "opq");
-            VerifyOpq(ctx, opq_e);
+            M.IsTrue(VerifyOpq(ctx, opq_e));
 
             return true;
         }
@@ -131,7 +131,7 @@ namespace Sync.Tests
         public static bool VerifyControl(SyncControler ctrl, XmlElement e)
         {
             XmlElement bks_e = XmlKit.SelectSingle(e, "bks");
-            VerifyBackups(ctrl, bks_e);
+            M.IsTrue(VerifyBackups(ctrl, bks_e));
             return true;
         }
         public static bool VerifyBackups(SyncControler ctrl, XmlElement e)
