@@ -75,10 +75,10 @@ Public Class frmAlignPrinter
     Private Sub frmAlignPrinter_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         xAsDelta = util.readXmlValue(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\ALP\settings\Settings.xml", "//settings/xAsDelta")
         yAsDelta = util.readXmlValue(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\ALP\settings\Settings.xml", "//settings/yAsDelta")
-        ' Saved offsets are added once to the designer position, so the preview starts already
-        ' shifted.
+        ' Saved offsets are applied once to the designer position, so the preview starts already
+        ' shifted. A positive yAsDelta is upwards, as the wizard prints it.
         pnlPage.Location = New Point((pnlPage.Location.X + xAsDelta), pnlPage.Location.Y)
-        pnlPage.Location = New Point(pnlPage.Location.X, (pnlPage.Location.Y + yAsDelta))
+        pnlPage.Location = New Point(pnlPage.Location.X, (pnlPage.Location.Y - yAsDelta))
         updateLabel()
     End Sub
 
@@ -116,15 +116,15 @@ Public Class frmAlignPrinter
         Y = scaler.MilimetersToPixels(297, 100) / 2
 
         'vertical
-        e.Graphics.DrawLine(Pens.Black, New Point(X + xAsDelta, Y + yAsDelta - 125), New Point(X + xAsDelta, Y + yAsDelta + 125))
+        e.Graphics.DrawLine(Pens.Black, New Point(X + xAsDelta, Y - yAsDelta - 125), New Point(X + xAsDelta, Y - yAsDelta + 125))
         'horizontal
-        e.Graphics.DrawLine(Pens.Black, New Point(X + xAsDelta - 125, Y + yAsDelta), New Point(X + xAsDelta + 125, Y + yAsDelta))
+        e.Graphics.DrawLine(Pens.Black, New Point(X + xAsDelta - 125, Y - yAsDelta), New Point(X + xAsDelta + 125, Y - yAsDelta))
 
 
         ' The grid is 20 cells of 5, so 100 wide; starting 50 up and left centres it on the
         ' shifted crosshair.
         X = X - 50 + xAsDelta
-        Y = Y - 50 + yAsDelta
+        Y = Y - 50 - yAsDelta
 
         For h = 0 To 19
             For w = 0 To 19

@@ -278,6 +278,33 @@ Public Class WizardTests
     End Sub
 
     <Fact>
+    Public Sub AlignPrinterShowsAndPrintsAnOffsetUpWhereUpLeftIt()
+        Dim util As New Utilities
+        util.EditXml("0", "yAsDelta")
+        Run(Sub()
+                Dim align As New frmAlignPrinter With {.MdiParent = Main}
+                align.Show()
+                align.btnUp.PerformClick()
+                align.btnUp.PerformClick()
+                Dim moved As Point = align.pnlPage.Location
+                align.btnOk.PerformClick()
+                Dim again As New frmAlignPrinter With {.MdiParent = Main}
+                again.Show()
+                Assert.Equal(moved, again.pnlPage.Location)
+                ' The crosshair's horizontal line, 100 pixels right of the page centre.
+                Dim x As Integer = New Scaler().MilimetersToPixels(210, 100) / 2 + 100
+                Dim y As Integer = New Scaler().MilimetersToPixels(297, 100) / 2
+                Using page As New Bitmap(850, 1200), g As Graphics = Graphics.FromImage(page)
+                    g.Clear(Color.White)
+                    Handle(again, "pdoc_PrintPage", New Printing.PrintPageEventArgs(g, Rectangle.Empty, Rectangle.Empty, New Printing.PageSettings()))
+                    Assert.Equal({Color.Black.ToArgb(), Color.White.ToArgb()}, {page.GetPixel(x, y - 2).ToArgb(), page.GetPixel(x, y + 2).ToArgb()})
+                End Using
+                again.Close()
+            End Sub)
+        util.EditXml("0", "yAsDelta")
+    End Sub
+
+    <Fact>
     Public Sub MasterEditorSavesAPageDesign()
         Dim page As String = Documents & "/pages/MasterTest.xml"
         Dim master As frmMasterEditor = Nothing
