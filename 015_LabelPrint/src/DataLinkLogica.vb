@@ -240,13 +240,13 @@ Public Class DataLinkLogica
                 'Correct value and correct link corresponds
                 If IsNumeric(strg) Then
                     Select Case pad(pad.Length - 2)
-                        Case "SL" : oldPath = oldPath.Replace("SL", "SD") : oldPath = oldPath.Replace(pic, "1.gif") : pic = pic.Replace(pic.Chars(0), "1")
-                        Case "LL" : oldPath = oldPath.Replace("LL", "LD") : oldPath = oldPath.Replace(pic, "1.gif") : pic = pic.Replace(pic.Chars(0), "1")
+                        Case "SL" : oldPath = oldPath.Replace("SL", "SD") : oldPath = oldPath.Replace(pic, "1.gif") : pic = "1.gif"
+                        Case "LL" : oldPath = oldPath.Replace("LL", "LD") : oldPath = oldPath.Replace(pic, "1.gif") : pic = "1.gif"
                     End Select
                 Else
                     Select Case pad(pad.Length - 2)
-                        Case "SD" : oldPath = oldPath.Replace("SD", "SL") : oldPath = oldPath.Replace(pic, "A.gif") : pic = pic.Replace(pic.Chars(0), "A")
-                        Case "LD" : oldPath = oldPath.Replace("LD", "LL") : oldPath = oldPath.Replace(pic, "A.gif") : pic = pic.Replace(pic.Chars(0), "A")
+                        Case "SD" : oldPath = oldPath.Replace("SD", "SL") : oldPath = oldPath.Replace(pic, "A.gif") : pic = "A.gif"
+                        Case "LD" : oldPath = oldPath.Replace("LD", "LL") : oldPath = oldPath.Replace(pic, "A.gif") : pic = "A.gif"
                     End Select
                 End If
 

@@ -31,6 +31,12 @@ Public Class LinkRuleTests
     End Sub
 
     <Fact>
+    Public Sub AnIndexImageTakesACharacterOfTheOtherKind()
+        Assert.Equal("SD\7.gif", Picture("SL\Index.gif", Characters(0, 1), "7"))
+        Assert.Equal("SL\C.gif", Picture("SD\Index.gif", Characters(0, 1), "C"))
+    End Sub
+
+    <Fact>
     Public Sub MissingCharactersGiveIndexOrTheDefaultCharacter()
         Assert.Equal("SL\Index.gif", Picture("SL\A.gif", Characters(5, 1), "AB"))
         Assert.Equal("SL\A.gif", Picture("SL\A.gif", Characters(5, 1), "AB", True))
