@@ -139,17 +139,21 @@ Public Class DataLinkLogica
                             control.Text = getText(controlLink.text, index, dtsData)
                         Else : control.Text = getText(controlLink.text, grdData)
                         End If
-                        ' With a colour set present, the colour changes only for values in the
-                        ' set. Other values keep whatever colour the control already had.
+                        ' With a colour set holding colours, values in the set take their colour and
+                        ' other values transparent and black. An empty set keeps the control's colour.
                         If Not IsNothing(controlLink.getBackgroundSet()) Then
                             If controlLink.backContains(control.Text) Then
                                 control.BackColor = util.getColor(controlLink.getBackgroundColor(control.Text))
+                            ElseIf controlLink.getBackgroundSet().Count > 0 Then
+                                control.BackColor = Color.Transparent
                             End If
                         Else : control.BackColor = Color.Transparent
                         End If
                         If Not IsNothing(controlLink.getForegroundSet()) Then
                             If controlLink.foreContains(control.Text) Then
                                 control.ForeColor = util.getColor(controlLink.getForeColor(control.Text))
+                            ElseIf controlLink.getForegroundSet().Count > 0 Then
+                                control.ForeColor = Color.Black
                             End If
                         Else : control.ForeColor = Color.Black
                         End If

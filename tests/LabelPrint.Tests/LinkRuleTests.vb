@@ -58,4 +58,24 @@ Public Class LinkRuleTests
         Assert.Equal("SL\Blue.gif", Picture("SL\A.gif", link, " blauw "))
         Assert.Equal("SL\Index.gif", Picture("SL\A.gif", link, "purple"))
     End Sub
+
+    <Fact>
+    Public Sub ATextTakesTheSetColoursOnlyForTheValuesInTheSet()
+        Words("frmMain")
+        Dim label As New PictureBox
+        Dim text As New TurnableLabel With {.Name = "Label0"}
+        label.Controls.Add(text)
+        Dim link As New LabelLink With {.text = "{Value}"}
+        link.addBackgroundColor("urgent", "Yellow")
+        link.addForeColor("urgent", "Red")
+        Dim data As New DataSet
+        data.Tables.Add().Columns.Add("Value")
+        data.Tables(0).Rows.Add("urgent")
+        data.Tables(0).Rows.Add("normal")
+        Dim logic As New DataLinkLogica
+        logic.generateImage(New Hashtable From {{"Label0", link}}, label, 0, New Hashtable, data, False)
+        Assert.Equal({Color.Yellow, Color.Red}, {text.BackColor, text.ForeColor})
+        logic.generateImage(New Hashtable From {{"Label0", link}}, label, 1, New Hashtable, data, False)
+        Assert.Equal({Color.Transparent, Color.Black}, {text.BackColor, text.ForeColor})
+    End Sub
 End Class
