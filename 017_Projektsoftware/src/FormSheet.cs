@@ -833,11 +833,11 @@ namespace Projektsoftware
         public uint CreatePDF(string PDFFile, List<string> TextBoxesContent, bool OpenAfterCreate, Image Logo, double Factor)
         {
             uint Error = 0;
+            CultureInfo culture = Thread.CurrentThread.CurrentCulture;
             try
             {
                 // Alle Stringoperationen in Englisch ausführen (Twips->Pixel);
 
-                CultureInfo culture = Thread.CurrentThread.CurrentCulture;
                 // Number text exchanged with Excel is formatted in en-US for the length of the
                 // export.
                 Thread.CurrentThread.CurrentCulture = new CultureInfo("en-US");
@@ -869,7 +869,6 @@ namespace Projektsoftware
 
                 SmartTable.SetCellBitmap(1, 0, null);
                 SmartTable.SetCellBitmap(1, Style.MergCells[3, 1], null);
-                Thread.CurrentThread.CurrentCulture = culture;
             }
             catch (Exception Exc)
             {
@@ -880,6 +879,10 @@ namespace Projektsoftware
                 }
                 // Bit 32 in the result marks a failed export. A return of 0 means success.
                 Error |= 32;
+            }
+            finally
+            {
+                Thread.CurrentThread.CurrentCulture = culture;
             }
             return Error;
         }//EndOf CreatePDF()
@@ -966,6 +969,8 @@ namespace Projektsoftware
                 ((Excel.Worksheet)MyDoc.Worksheets[i]).Delete();
             }
             Excel.Worksheet MyWorkSheet = (Excel.Worksheet)MyDoc.Worksheets.get_Item(1);  //Name des Arbeitsbereichs
+            try
+            {
             MyWorkSheet.Name = SheetName;
             // Content and merges come first, and the page setup is applied to the finished sheet.
             SetExcelContentAndFormatting2(MyWorkSheet, Logo);
@@ -1017,8 +1022,11 @@ namespace Projektsoftware
                                                                             misValue, misValue, misValue, misValue, misValue, misValue);
             }
             MyApp.ScreenUpdating = true;
-            // Changes are discarded on close, because saving has already happened above. The
-            // worksheet, workbook and application are then released in that order.
+            }
+            finally
+            {
+            // Changes are discarded on close, because saving has already happened above or has
+            // failed. The worksheet, workbook and application are then released in that order.
             MyDoc.Close(false, misValue, misValue);
             MyApp.Quit();
             ReleaseObject(MyWorkSheet);
@@ -1026,6 +1034,7 @@ namespace Projektsoftware
             ReleaseObject(MyApp);
 
             Thread.CurrentThread.CurrentCulture = culture;
+            }
 
             return (ExcelOutOK);
         }//EndOf ExcelOut()

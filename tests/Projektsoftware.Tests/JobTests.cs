@@ -1,8 +1,10 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Reflection;
+using System.Threading;
 using System.Windows.Forms;
 using ClosedXML.Excel;
 using GMap.NET.WindowsForms;
@@ -307,6 +309,30 @@ namespace Projektsoftware.Tests
             Assert.Contains(Path.Combine(dir, "sheet.pdf"), File.ReadAllText(Path.Combine(Environment.GetEnvironmentVariable("HOME"), "opened.txt")));
             Click("MenuLogo_Click");
             Assert.False(fs.GetShowLogo());
+        }
+
+        [Fact]
+        public void AFailedFormSheetExportGivesTheCultureBack()
+        {
+            AddStick("4261", 2);
+            SelectAll();
+            CultureInfo culture = Thread.CurrentThread.CurrentCulture;
+            Thread.CurrentThread.CurrentCulture = new CultureInfo("de-DE");
+            SaveFileDialog save = Get<SaveFileDialog>("SaveFile");
+            try
+            {
+                // the chosen folder is gone by the time the sheet is saved
+                foreach (int filter in new[] { 1, 2 })
+                {
+                    save.FilterIndex = filter;
+                    using (Dialogs d = new Dialogs()) { d.Paths.Enqueue(Path.Combine(dir, "gone", "sheet" + (filter == 1 ? ".xlsx" : ".pdf"))); Click("MenuSaveFormSheet_Click"); Assert.NotEmpty(d.Messages); }
+                    Assert.Equal("de-DE", Thread.CurrentThread.CurrentCulture.Name);
+                }
+            }
+            finally
+            {
+                Thread.CurrentThread.CurrentCulture = culture;
+            }
         }
 
         [Fact]
