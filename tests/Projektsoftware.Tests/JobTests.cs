@@ -156,6 +156,18 @@ namespace Projektsoftware.Tests
         }
 
         [Fact]
+        public void AMitFileLongerThanTheReadersBufferIsImportedOnce()
+        {
+            AddStick("4262", 24);
+            SelectAll();
+            string mit = Path.Combine(dir, "long.mit");
+            Get<SaveFileDialog>("SaveFile").FilterIndex = 2;
+            using (Dialogs d = new Dialogs()) { d.Paths.Enqueue(mit); Click("MenuExport_Click"); }
+            using (Dialogs d = new Dialogs()) { d.Paths.Enqueue(mit); Click("MenuImport_Click"); }
+            Assert.Equal(24, Data.GetDataSets("MIT-File").Count);
+        }
+
+        [Fact]
         public void SelectedDataSetsAreExportedToXlsx()
         {
             AddStick("4244", 3);
