@@ -43,8 +43,8 @@ namespace Calvinor.Office
         }
 
         /// <summary>
-        /// Returns true when the workbook whose FullName equals Path is in WorkBranch. The
-        /// comparison is case-sensitive here, unlike the Word monitor.
+        /// Returns true when the workbook whose FullName equals Path is in WorkBranch, and keeps it
+        /// as Book. The comparison is case-sensitive here, unlike the Word monitor.
         /// </summary>
         private bool DoCheck()
         {
@@ -54,6 +54,7 @@ namespace Calvinor.Office
                 {
                     if (book.FullName == Path)
                     {
+                        Book = book;
                         return true;
                     }
                 }
@@ -102,8 +103,8 @@ namespace Calvinor.Office
             {
                 isOpen = false;
                 Nano.Ext.Logs.Log.d("[open excel path]: {0}", path);
-                // An instance already running with this file is reused. Only the window is shown,
-                // and Book is not set on this path.
+                // An instance already running with this file is reused. Only the window is shown;
+                // Book was set when the file was found.
                 if (CheckFileIsOpen(path))
                 {
                     App.Visible = true;

@@ -50,6 +50,7 @@ namespace Calvinor.Office
                 {
                     if (book.FullName == Path)
                     {
+                        Doc = book;
                         return true;
                     }
                 }
@@ -91,8 +92,8 @@ namespace Calvinor.Office
         }
 
         /// <summary>
-        /// A presentation that is already open is brought to the front. On that path Doc is not
-        /// set, so a later CloseFile on it fails and is logged.
+        /// A presentation that is already open is brought to the front; Doc was set when it was
+        /// found.
         /// </summary>
         public bool openFile(string path, bool readOnly)
         {
