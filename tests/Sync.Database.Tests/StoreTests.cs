@@ -177,7 +177,8 @@ namespace Sync.Database.Tests
             Assert.NotEqual(a.Id, b.Id);
             // a rename in place, then a move into a folder
             Assert.True(ss.Ltr.MoveTo(a.Id, "C.txt"));
-            Assert.Equal(a.Id, ss.Ltr.FindByPath("c.txt").Id);
+            Assert.True(ss.Ltr.MoveTo(a.Id, "c.TXT"));
+            Assert.Equal("c.TXT", ss.Ltr.FindByPath("c.txt").Name);
             var d = ss.Ltr.CreateItem(ss.Ltr.GetRoot(), "D", 16, 1, 2, "", 0);
             Assert.True(ss.Ltr.MoveTo(b.Id, "D/B.txt"));
             Assert.Equal(b.Id, ss.Ltr.FindByPath("d/b.txt").Id);

@@ -125,15 +125,16 @@ namespace Sync.Database.Jdb.Impls
                 var curNode = InternalGet(id);
                 var curParent = curNode.Pid == newParent.Id ? newParent : InternalGet(curNode.Pid);
                 // The old name is kept so it can be removed from the old parent after curNode.Name
-                // has been overwritten.
+                // has been overwritten. It is removed first, so a rename that only changes case
+                // keeps the entry.
                 var tempPath = curNode.Name;
 
                 curNode.Name = XPath.GetFileName(path);
-                newParent.TryAdd(curNode.Name, curNode.Id);
-                curNode.Pid = newParent.Id;
-
                 long x;
                 curParent.TryRemove(tempPath, out x);
+
+                newParent.TryAdd(curNode.Name, curNode.Id);
+                curNode.Pid = newParent.Id;
 
                 Put(newParent.Id, FromItem(newParent));
                 Put(curNode.Id, FromItem(curNode));
