@@ -175,11 +175,11 @@ namespace Sync.Database.Tests
             Assert.Equal(a.Id, ss.Ltr.FindByPath("a.txt").Id);
             var b = ss.Ltr.CreateItem(ss.Ltr.GetRoot(), "B.txt", 0, 1, 2, "", 3);
             Assert.NotEqual(a.Id, b.Id);
-            // a rename in place, then a move into a folder
+            // renames in place, the second only of case, then a move into a folder
             Assert.True(ss.Ltr.MoveTo(a.Id, "C.txt"));
             Assert.True(ss.Ltr.MoveTo(a.Id, "c.TXT"));
             Assert.Equal("c.TXT", ss.Ltr.FindByPath("c.txt").Name);
-            var d = ss.Ltr.CreateItem(ss.Ltr.GetRoot(), "D", 16, 1, 2, "", 0);
+            ss.Ltr.CreateItem(ss.Ltr.GetRoot(), "D", 16, 1, 2, "", 0);
             Assert.True(ss.Ltr.MoveTo(b.Id, "D/B.txt"));
             Assert.Equal(b.Id, ss.Ltr.FindByPath("d/b.txt").Id);
             Assert.Null(ss.Ltr.FindByPath("b.txt"));
