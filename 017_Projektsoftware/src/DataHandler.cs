@@ -851,7 +851,10 @@ namespace Projektsoftware
             
             if (File.Exists(Filename))
             {
-                WriteT3File(InUSB, InMPCreator, InSettings);
+                if (WriteT3File(InUSB, InMPCreator, InSettings) != 0)
+                {
+                    return false;
+                }
             }
             else
             {
@@ -873,8 +876,12 @@ namespace Projektsoftware
                         String AlternatePath = Environment.GetFolderPath(Environment.SpecialFolder.Personal);
                         String FName = Path.GetFileName(Filename);
                         InUSB.SetFilepath(Path.Combine(AlternatePath, FName));
-                        WriteT3File(InUSB, InMPCreator, InSettings);
+                        uint Ret = WriteT3File(InUSB, InMPCreator, InSettings);
                         InUSB.SetFilepath(Filename);
+                        if (Ret != 0)
+                        {
+                            return false;
+                        }
                     }
                     else if (dlg_dr == System.Windows.Forms.DialogResult.No)
                     {
@@ -967,6 +974,8 @@ namespace Projektsoftware
                     encrypted = false;
                 }
             }
+            // An encrypted line holds one inverted byte a character, so it is read one character a byte.
+            if (encrypted) sw = new StreamReader(sw.BaseStream, System.Text.Encoding.GetEncoding(28591));
             sw.BaseStream.Position = 0;
             sw.DiscardBufferedData();
             while (!sw.EndOfStream)

@@ -685,6 +685,7 @@ namespace Projektsoftware
                {
 
                     bool FoundStationFor2LayerCalc = false;
+                    bool FoundStationFor3LayerCalc = false;
           
                     T3DataSet ExaminedDataSets = SelDataSets[i];
 
@@ -740,22 +741,20 @@ namespace Projektsoftware
                                         if (belongs_to_3layer)
                                         {
                                              StationListFor3LayerCalc[j].addDataSet(ExaminedDataSets);
-                                             FoundStationFor2LayerCalc = true;
+                                             FoundStationFor3LayerCalc = true;
                                         }
                                    }
                               }
 
-                              // The flag is set by a match in either list. New stations are
-                              // created only when no list took the dataset. A dataset that joins
-                              // an existing station in one list therefore opens no station in the
-                              // other.
-                              if (!FoundStationFor2LayerCalc)
+                              // Each list whose stations did not take the dataset opens a new station
+                              // for it.
+                              if (!FoundStationFor2LayerCalc || !FoundStationFor3LayerCalc)
                               {
-                                   if (belongs_to_2Layer)
+                                   if (belongs_to_2Layer && !FoundStationFor2LayerCalc)
                                    {
                                         StationListFor2LayerCalc.Add(new Station(ExaminedDataSets));
                                    }
-                                   if (belongs_to_3layer)
+                                   if (belongs_to_3layer && !FoundStationFor3LayerCalc)
                                    {
                                         StationListFor3LayerCalc.Add(new Station(ExaminedDataSets));
                                    }

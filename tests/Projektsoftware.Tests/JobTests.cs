@@ -168,6 +168,21 @@ namespace Projektsoftware.Tests
         }
 
         [Fact]
+        public void AnEncryptedMitFileIsImported()
+        {
+            AddStick("4263", 3);
+            SelectAll();
+            string mit = Path.Combine(dir, "plain.mit"), encrypted = Path.Combine(dir, "encrypted.mit");
+            Get<SaveFileDialog>("SaveFile").FilterIndex = 2;
+            using (Dialogs d = new Dialogs()) { d.Paths.Enqueue(mit); Click("MenuExport_Click"); }
+            // the legacy encryption: each byte of a line inverted, the line ends kept
+            File.WriteAllBytes(encrypted, File.ReadAllBytes(mit).Select(b => b == 10 || b == 13 ? b : (byte)(255 - b)).ToArray());
+            using (Dialogs d = new Dialogs()) { d.Paths.Enqueue(encrypted); Click("MenuImport_Click"); }
+            Assert.Equal(Data.GetDataSets("4263").Select(x => x.getLocation() + x.getClockTime() + x.getDepth()),
+                Data.GetDataSets("MIT-File").Select(x => x.getLocation() + x.getClockTime() + x.getDepth()));
+        }
+
+        [Fact]
         public void SelectedDataSetsAreExportedToXlsx()
         {
             AddStick("4244", 3);
@@ -278,6 +293,29 @@ namespace Projektsoftware.Tests
             }
             Assert.True(asked);
             Assert.True(Get<bool>("IsThreeLayer"));
+        }
+
+        [Fact]
+        public void ASurfaceLayerJoinsTheTwoLayerStationAlsoWhereAThreeLayerStationCameFirst()
+        {
+            GeneralSettings gs = new GeneralSettings();
+            gs.SetUnitSystem(UnitSys.meter);
+            gs.WriteSettings();
+            USBStick usb = AddStick("4264", 0);
+            usb.AddDataSets(new List<T3DataSet> { DeviceLibraryTests.DS(1, 100, TypeDef.layerEN[2], TypeDef.axisEN[2], 300, DateTime.Now),
+                DeviceLibraryTests.DS(1, 100, TypeDef.layerEN[1], TypeDef.axisEN[2], 400, DateTime.Now),
+                DeviceLibraryTests.DS(1, 100, TypeDef.layerEN[6], TypeDef.axisEN[2], 600, DateTime.Now) });
+            Data.ReSetDataSetIDs();
+            Call("FillTable", true);
+            using (Dialogs d = new Dialogs())
+            {
+                d.Forms.Enqueue(f => ((Button)f.Controls.Find("BtnTwoLayer", true)[0]).PerformClick());
+                Table.SelectAll();
+                Call("UpdatePreview", true);
+                Dialogs.Pump(300);
+            }
+            Assert.False(Get<bool>("IsThreeLayer"));
+            Assert.Contains("40", SheetRow(0));
         }
 
         [Fact]
@@ -536,6 +574,18 @@ namespace Projektsoftware.Tests
             Assert.False(e.Cancel);
             Assert.Single(FileDataSets(a.GetFilepath()));
             Assert.Equal(2, FileDataSets(b.GetFilepath()).Count);
+        }
+
+        [Fact]
+        public void ClosingStopsWhenAStickCannotBeWritten()
+        {
+            USBStick a = AddStick("4265", 2);
+            a.DeleteDataSet(a.GetDataSets()[0].getID());
+            FormClosingEventArgs e = new FormClosingEventArgs(CloseReason.UserClosing, false);
+            using (new FileStream(a.GetFilepath(), FileMode.Open, FileAccess.Read, FileShare.None))
+            using (Dialogs d = new Dialogs()) Call("Main_FormClosing", main, e);
+            Assert.True(e.Cancel);
+            Assert.Equal(2, FileDataSets(a.GetFilepath()).Count);
         }
 
         [Fact]
