@@ -137,6 +137,14 @@ namespace DocumentExport.Tests
         [Fact]
         public void PrintsAnImage()
         {
+            Assert.Matches(@"image\s+60\s+40\s", PrintImage("0", "0"));
+            // at actual size (60 x 40 pixels at 96 dpi) inside the standard margins
+            Assert.Matches(@"\s96\s+96\s", PrintImage("1", "1"));
+        }
+
+        /// <summary>Prints Png() fitted to the page (place 0) or at actual size (1), with no (margin 0) or the standard margins (1); returns pdfimages' list.</summary>
+        static string PrintImage(string place, string margin)
+        {
             string config = Config("image.ini", new Dictionary<string, string>
             {
                 [StringTable.LookupText56()] = Printer,
@@ -145,18 +153,18 @@ namespace DocumentExport.Tests
             }, new Dictionary<string, string>
             {
                 [StringTable.LookupText24()] = "1",
-                [StringTable.LookupText69()] = "0",
+                [StringTable.LookupText69()] = place,
                 [StringTable.LookupText29()] = "-1",
                 [StringTable.LookupText42()] = StringTable.LookupText22(),
                 [StringTable.LookupText47()] = "100",
                 [StringTable.LookupText28()] = "1",
-                [StringTable.LookupText70()] = "0",
+                [StringTable.LookupText70()] = margin,
                 [StringTable.LookupText71()] = "1",
                 [StringTable.LookupText72()] = "1"
             });
             string[] before = Pdfs();
             Assert.Equal(Result(ConversionResult.Success), Run("--print", "-c", config, "-k", Token(0)));
-            Assert.Matches(@"image\s+60\s+40\s", Landed(before, "pdfimages", "-list {0}", list => Regex.IsMatch(list, @"image\s+60\s+40\s")));
+            return Landed(before, "pdfimages", "-list {0}", list => Regex.IsMatch(list, @"image\s+60\s+40\s"));
         }
 
         /// <summary>

@@ -242,10 +242,14 @@ namespace DocumentExport
                         rectDest.Height = maxHeight;
                         rectDest.Width = (float)(rectDest.Height * (sizeX / sizeY));
                     }
-                    ev.Graphics.DrawImage(this.printImage, rectDest);
-                    ev.HasMorePages = false;
+                    // Custom and actual size are placed below, inside the margins.
+                    if (placeType == ExportMode.fittopage)
+                    {
+                        ev.Graphics.DrawImage(this.printImage, rectDest);
+                        ev.HasMorePages = false;
 
-                    return;
+                        return;
+                    }
                 }
 
 
@@ -290,10 +294,11 @@ namespace DocumentExport
                     }
                     rectDest.Width = sizeX;
                     rectDest.Height = sizeY;
-                    // Centres the image at actual size. The offsets are never negative here
-                    // because oversize images were diverted above.
-                    rectDest.Y = (maxHeight - sizeY) / 2f;
-                    rectDest.X = (maxWidth - sizeX) / 2f;
+                    // Centres the image at actual size, inside the margins when there are any.
+                    // The offsets are never negative here because oversize images were diverted
+                    // above.
+                    rectDest.Y += (maxHeight - sizeY) / 2f;
+                    rectDest.X += (maxWidth - sizeX) / 2f;
                 }
 
                 ev.Graphics.DrawImage(printImage, rectDest);
