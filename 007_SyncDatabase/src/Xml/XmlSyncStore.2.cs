@@ -72,9 +72,15 @@ namespace Sync.Database.Xml
             }
         }
 
+        /// <summary>
+        /// Takes the lock of Dump, so a close never meets a save that is swapping the file.
+        /// </summary>
         public override void Close()
         {
-            Data.Close();
+            lock (m_dataMetux)
+            {
+                Data.Close();
+            }
         }
         public override void Distroy()
         {
