@@ -117,9 +117,9 @@ Public Class LabelGenerator
     '''     if will also distort, since the linkedLabels get not resized
     ''' </remarks>
     Function getLabelOfSize(ByVal width As Integer, ByVal height As Integer) As Bitmap
-        ' Rescales pnlLabel in place from oldDpi to dpi. The constructor sets both to the same
-        ' value, so the panel size only changes if setDpi was called in between.
-        scaleLabel(pnlLabel)
+        ' Rescales pnlLabel in place by one factor, so that it fits width x height mm at dpi and
+        ' keeps its proportions.
+        Scale(pnlLabel, oldDpi * Math.Min(scaler.MilimetersToPixels(width, dpi) / pnlLabel.Width, scaler.MilimetersToPixels(height, dpi) / pnlLabel.Height))
         Return drawLabelImage()
     End Function
 

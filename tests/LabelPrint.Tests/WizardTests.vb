@@ -109,6 +109,8 @@ Public Class WizardTests
         Dim first As Bitmap = generator.getLabel(0)
         Assert.Equal(New Size(1654, 874), first.Size)
         Assert.True(dark(generator.getLabel(1)) > 3 * dark(first))
+        ' fitted into 35 x 30 mm in its own proportions: half its 70 x 37 mm
+        Assert.Equal(New Size(827, 437), generator.getLabelOfSize(35, 30).Size)
     End Sub
 
     <Fact>
